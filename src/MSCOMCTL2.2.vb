@@ -1,0 +1,3 @@
+Partial Public Class MSComCtl2
+
+End Class

@@ -1,0 +1,33 @@
+Option Strict Off
+Option Explicit On
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Class VB6Animation
+       Inherits System.Windows.Forms.UserControl
+
+       'UserControl 重写 Dispose，以清理组件列表。
+       <System.Diagnostics.DebuggerNonUserCode()> _
+       Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+           If disposing AndAlso components IsNot Nothing Then
+               components.Dispose()
+           End If
+           MyBase.Dispose(disposing)
+       End Sub
+
+       'Windows 窗体设计器所必需的
+       Private components As System.ComponentModel.IContainer
+
+       '注意: 以下过程是 Windows 窗体设计器所必需的
+       '可以使用 Windows 窗体设计器修改它。  
+       '不要使用代码编辑器修改它。
+       <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+           Me.SuspendLayout()
+           '
+           'VB6Animation
+           '
+           Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+           Me.Name = "VB6Animation"
+           Me.Size = New System.Drawing.Size(93, 30)
+           Me.ResumeLayout(False)
+
+       End Sub
+End Class

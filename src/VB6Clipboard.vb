@@ -1,0 +1,80 @@
+Imports System.Windows.Forms
+Imports Microsoft.VisualBasic.Compatibility
+
+''' <summary>
+''' Implements the class: Clipboard object
+''' </summary>
+<VB6Object("VB.Clipboard")> Public Class VB6Clipboard
+
+    Public Sub Clear()
+        My.Computer.Clipboard.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Defaults to bitmap, matching the legacy Clipboard object's default.
+    ''' </summary>
+    Public Function GetData(Optional ByVal format As VBRUN.ClipBoardConstants = VBRUN.ClipBoardConstants.vbCFBitmap) As Object
+        Return My.Computer.Clipboard.GetData(ClipboardConstant2DataFormat(format))
+    End Function
+
+    Public Function GetFormat(ByVal format As VBRUN.ClipBoardConstants) As Boolean
+        Return My.Computer.Clipboard.ContainsData(ClipboardConstant2DataFormat(format))
+    End Function
+
+    ''' <summary>
+    ''' A negative format (default -1) reads unformatted text. Any non-negative value other than
+    ''' vbCFRTF reads plain Text.
+    ''' </summary>
+    Public Function GetText(Optional ByVal format As Integer = -1) As String
+        If format < 0 Then
+            Return My.Computer.Clipboard.GetText()
+        Else
+            Return My.Computer.Clipboard.GetText(ClipboardConstant2TextDataFormat(format))
+        End If
+    End Function
+
+    Public Sub SetData( _
+            ByVal data As Object, _
+            Optional ByVal format As VBRUN.ClipBoardConstants = VBRUN.ClipBoardConstants.vbCFBitmap)
+
+        My.Computer.Clipboard.SetData(ClipboardConstant2DataFormat(format), data)
+
+        ' A DIB is stored under both Bitmap and Dib, so readers asking for either format find it.
+        If format = VBRUN.ClipBoardConstants.vbCFDIB Then _
+                My.Computer.Clipboard.SetData(DataFormats.Dib, data)
+    End Sub
+
+    Public Sub SetText(ByVal str As String, Optional ByVal format As Integer = -1)
+        If format < 0 Then
+            My.Computer.Clipboard.SetText(str)
+        Else
+            My.Computer.Clipboard.SetText(str, ClipboardConstant2TextDataFormat(format))
+        End If
+    End Sub
+
+#Region "Conversion Utils"
+    Private Function ClipboardConstant2DataFormat(ByVal format As Integer) As String
+        Select Case format
+            Case VBRUN.ClipBoardConstants.vbCFBitmap : Return DataFormats.Bitmap
+            ' vbCFDIB maps to Bitmap too, so GetData and GetFormat with vbCFDIB look at the Bitmap
+            ' entry.
+            Case VBRUN.ClipBoardConstants.vbCFDIB : Return DataFormats.Bitmap
+            Case VBRUN.ClipBoardConstants.vbCFEMetafile : Return DataFormats.EnhancedMetafile
+            Case VBRUN.ClipBoardConstants.vbCFFiles : Return DataFormats.FileDrop
+            Case VBRUN.ClipBoardConstants.vbCFMetafile : Return DataFormats.MetafilePict
+            Case VBRUN.ClipBoardConstants.vbCFPalette : Return DataFormats.Palette
+            Case VBRUN.ClipBoardConstants.vbCFRTF : Return DataFormats.Rtf
+            Case VBRUN.ClipBoardConstants.vbCFText : Return DataFormats.Text
+            Case Else : Return ""
+        End Select
+    End Function
+
+    Private Function ClipboardConstant2TextDataFormat(ByVal format As Integer) As TextDataFormat
+        Select Case format
+            Case VBRUN.ClipBoardConstants.vbCFRTF : Return TextDataFormat.Rtf
+            Case Else : Return TextDataFormat.Text
+        End Select
+    End Function
+#End Region
+
+End Class

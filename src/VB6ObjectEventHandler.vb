@@ -1,0 +1,4 @@
+''' <summary>
+''' A generic object VB6 event
+''' </summary>
+Public Delegate Sub VB6ObjectEventHandler(ByRef evInfo As VB6EventInfo)
