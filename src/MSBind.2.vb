@@ -1,2 +1,0 @@
-Partial Public Class MSBind
-End Class

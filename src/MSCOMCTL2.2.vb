@@ -1,3 +1,0 @@
-Partial Public Class MSComCtl2
-
-End Class

@@ -1,2 +1,0 @@
-Partial Public Class MSDataListLib
-End Class
