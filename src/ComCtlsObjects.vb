@@ -5,7 +5,7 @@ Imports System
 Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports MSComctlLib
+Imports DorteTia.VB6Library.MSComctlLib
 Imports DorteTia.VB6Library.Events
 
 

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports DorteTia.VB6Library.Events
 Imports VBADODB = ADODB
-Imports VBADODC = MSAdodcLib
+Imports VBADODC = DorteTia.VB6Library.MSAdodcLib
 
 
 ''' <summary>

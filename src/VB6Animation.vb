@@ -8,7 +8,7 @@ Imports System.Runtime.InteropServices.Marshal
 Imports System.Runtime.InteropServices
 Imports DorteTia.VB6Library.Internal
 Imports DorteTia.VB6Library.Events
-Imports MSComCtl2
+Imports DorteTia.VB6Library.MSComCtl2
 
 <DefaultEvent("Click"),
     VB6Object("MSComCtl2.Animation", IgnoreMembers:="Appearance|BorderStyle|FullWidth|FullHeight|Negotiate|Orig.+")>

@@ -161,7 +161,7 @@ Public Class VB6Array(Of T)
     ''' <summary>
     ''' Same as VB LBound() function.
     ''' </summary>
-    Public Function LBound(Optional ByVal rank As Int32 = 1) As Int32
+    Public Function LBound(Optional ByVal rank As Int32 = 1) As Int32 Implements IVB6Array.LBound
         ' A rank below 0 or above the array's rank raises error 9.
         If rank < 0 OrElse rank > Me.Rank Then
             Err.Raise(9)
@@ -177,7 +177,7 @@ Public Class VB6Array(Of T)
     ''' <summary>
     ''' Same as VB UBound() function.
     ''' </summary>
-    Public Function UBound(Optional ByVal rank As Int32 = 1) As Int32
+    Public Function UBound(Optional ByVal rank As Int32 = 1) As Int32 Implements IVB6Array.UBound
         If rank < 0 OrElse rank > Me.Rank Then
             Err.Raise(9)
         ElseIf rank = 1 Then
@@ -192,7 +192,7 @@ Public Class VB6Array(Of T)
     ''' <summary>
     ''' Clear the array contents.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IVB6Array.Clear
         System.Array.Clear(Me.items, 0, Me.items.Length)
     End Sub
 

@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports MSBind
+Imports DorteTia.VB6Library.MSBind
 Imports ADODB
 Imports VB = Microsoft.VisualBasic
 

@@ -636,7 +636,7 @@ Public Class VB6CheckBox
     ''' </summary>
     <BrowsableAttribute(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Property DataChanged() As Boolean
+    Property DataChanged() As Boolean Implements IVB6BoundControl.DataChanged
         Get
             Return m_DataChanged
         End Get
@@ -654,7 +654,7 @@ Public Class VB6CheckBox
 
     <DefaultValue(""), _
      Category("Data")> _
-    Public Property DataField() As String
+    Public Property DataField() As String Implements IVB6BoundControl.DataField
         Get
             Return m_DataField
         End Get
@@ -675,7 +675,7 @@ Public Class VB6CheckBox
 
     <BrowsableAttribute(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat() As VB6StdDataFormat
+    Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' Created on first read, so the getter never returns Nothing, even after Nothing
             ' was assigned.
@@ -699,7 +699,7 @@ Public Class VB6CheckBox
 
     <Category("Data"), _
     DefaultValue("")> _
-    Public Property DataMember() As String
+    Public Property DataMember() As String Implements IVB6BoundControl.DataMember
         Get
             Return m_DataMember
         End Get
@@ -726,7 +726,7 @@ Public Class VB6CheckBox
     Category("Data"), _
     Editor(GetType(DataSourceEditor), GetType(UITypeEditor)), _
     TypeConverter(GetType(DataSourceConverter))> _
-    Public Property DataSource() As Object
+    Public Property DataSource() As Object Implements IVB6BoundControl.DataSource
         Get
             Return m_DataSource
         End Get
@@ -748,7 +748,7 @@ Public Class VB6CheckBox
     Private m_DataFormatValues As String = ""
 
     <BrowsableAttribute(False), DefaultValue("")> _
-    Public Property DataFormatValues() As String
+    Public Property DataFormatValues() As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return m_DataFormatValues
         End Get

@@ -213,7 +213,7 @@ Public Class VB6ControlArray(Of T As IVB6Component)
                 mnu.Owner.Items.Remove(mnu)
             End If
         Else
-            Dim ctls As ComponentModel.Component = TryCast(ctrl, ComponentModel.Component)
+            Dim ctls As System.ComponentModel.Component = TryCast(ctrl, System.ComponentModel.Component)
 
             ctls.Container.Remove(ctls)
             Dim ownerForm As IVB6ComponentContainer = Nothing

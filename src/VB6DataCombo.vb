@@ -8,7 +8,7 @@ Imports Microsoft.VisualBasic.Compatibility
 ''' --------------------------------------------------------------------------------
 <VB6Object("MSDataListLib.DataCombo", DefaultMember:="Text", TranslateProperties:="Locked=Locked6", IgnoreMembers:="Bindings")> _
 <DefaultEvent("Click")> _
-Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6BoundControl
+Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6BoundControl, IVB6DataConsumer
 
 #Region "Private variables"
 
@@ -780,7 +780,7 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 
 	<DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden) _
 	 , Browsable(False)> _
-	Public Property DataFormat() As VB6StdDataFormat
+	Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
 		Get
 			' The format object is created on first read, so the getter returns Nothing only
 			' right after Nothing has been assigned.
@@ -794,7 +794,7 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 
 	<Category("Data") _
 	 , DefaultValue("")> _
-	Public Property DataMember() As String Implements IVB6DataConsumer.DataMember
+	Public Property DataMember() As String Implements IVB6DataConsumer.DataMember, IVB6BoundControl.DataMember
 		Get
 			Return m_DataMember
 		End Get
@@ -824,7 +824,7 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 
 	<Browsable(False) _
 	 , DefaultValue("")> _
-	Public Property DataFormatValues() As String
+	Public Property DataFormatValues() As String Implements IVB6BoundControl.DataFormatValues
 		Get
 			Return m_DataFormatValues
 		End Get

@@ -61,7 +61,7 @@ Partial Public Class VB6DataControlBase
     End Sub
 
     ' Derived classes must provide a type-specific recordset property
-    Protected Overridable Property UnderlyingRecordset() As Object
+    Protected Overridable Property UnderlyingRecordset() As Object Implements IVB6DataSource.UnderlyingRecordset
         Get
             ' The base class has no recordset, so this returns Nothing and the setter discards
             ' the value unless a derived class overrides it.
@@ -319,14 +319,14 @@ Partial Public Class VB6DataControlBase
     Private m_BoundControls As New List(Of IVB6BoundControl)
 
     ' All bound controls must be added to this list
-    Protected ReadOnly Property BoundControls() As List(Of IVB6BoundControl)
+    Protected ReadOnly Property BoundControls() As List(Of IVB6BoundControl) Implements IVB6DataSource.BoundControls
         Get
             Return m_BoundControls
         End Get
     End Property
 
     ' Occurs when a connection is established with a data source and it is ready to be used.
-    Event DataSourceOpen As EventHandler
+    Event DataSourceOpen As EventHandler Implements IVB6DataSource.DataSourceOpen
 
     ' raise the event, with the specified arguments
     Protected Overridable Sub OnDataSourceOpen()
@@ -334,7 +334,7 @@ Partial Public Class VB6DataControlBase
     End Sub
 
     ' Occurs when a connection to the data source is terminated.
-    Event DataSourceClose As EventHandler
+    Event DataSourceClose As EventHandler Implements IVB6DataSource.DataSourceClose
 
     ' raise the event, with the specified arguments
     Protected Overridable Sub OnDataSourceClose()

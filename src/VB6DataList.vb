@@ -10,7 +10,7 @@ Imports DorteTia.VB6Library.Events
 ''' of Visual Basic 6.
 ''' </remarks>
 <VB6Object("MSDataListLib.DataList", DefaultMember:="Text", IgnoreMembers:="Bindings", TranslateProperties:="Locked=Locked6")> _
-<DefaultEvent(NameOf(Click))> _
+<DefaultEvent("Click")> _
 Public Class VB6DataList : Inherits ListBox : Implements IVB6Control : Implements IVB6BoundControl
 
     Private m_Appearance As MSDataListLib.AppearanceConstants = MSDataListLib.AppearanceConstants.dbl3D

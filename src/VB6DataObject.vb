@@ -149,7 +149,7 @@ Public Class VB6DataObject
         ' A control is tried before a form. Any other source raises no event.
         Dim frm = TryCast(sourceControl, VB6Form)
 
-        For Each format In missingFormats
+        For Each format As Short In missingFormats
 
             If ctl IsNot Nothing Then
 

@@ -308,14 +308,14 @@ Public Partial Class VB6Form
     End Sub
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Components6 As List(Of Component)
+    Public ReadOnly Property Components6 As List(Of Component) Implements IVB6ComponentContainer.Components6
         Get
             Return m_Components6
         End Get
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property ComponentsNET As IContainer
+    Public ReadOnly Property ComponentsNET As IContainer Implements IVB6ComponentContainer.ComponentsNET
         Get
             Return components
         End Get
@@ -344,7 +344,7 @@ Public Partial Class VB6Form
         End Set
     End Property
 
-    Protected Friend Property TransparentControls As List(Of Control)
+    Protected Friend Property TransparentControls As List(Of Control) Implements IVB6ControlContainer.TransparentControls
         Get
             ' The cached list is handed to VB6Utils.GetTransparentControls on every read.
             ' ControlAdded_Handler drops the cache when a VB6Image or VB6Label is added or
@@ -362,7 +362,7 @@ Public Partial Class VB6Form
         End If
     End Sub
 
-    Friend Property LightweightControls As List(Of VB6LightweightControl)
+    Friend Property LightweightControls As List(Of VB6LightweightControl) Implements IVB6ComponentContainer.LightweightControls
         Get
             ' Built on first read and kept until it is assigned or ResetVariables clears it.
             If m_LightweightControls Is Nothing Then m_LightweightControls = VB6Utils.GetLightweightControls(Me)
@@ -762,7 +762,7 @@ Public Partial Class VB6Form
 
     <Category("Scale")>
     <DefaultValue(1)>
-    Public Property ScaleMode As VBRUN.ScaleModeConstants
+    Public Property ScaleMode As VBRUN.ScaleModeConstants Implements IVB6ControlContainer.ScaleMode
         Get
             Return m_ScaleMode
         End Get
@@ -903,11 +903,11 @@ Public Partial Class VB6Form
     ''' ScaleX and ScaleY use the fixed ratio of each named mode, not RatioX or RatioY, so a
     ''' user scale can be neither the source nor the target.
     ''' </summary>
-    Public Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Public Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleX
         Return ScaleXY(width, fromScale, toScale, True)
     End Function
 
-    Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleY
         Return ScaleXY(height, fromScale, toScale, False)
     End Function
 
@@ -1050,6 +1050,16 @@ Public Partial Class VB6Form
         Dim msg As Message = Message.Create(Handle, WM_SETREDRAW, IIf(enabled, New IntPtr(1), IntPtr.Zero), IntPtr.Zero)
         MyBase.WndProc(msg)
     End Sub
+
+    ''' <summary>
+    ''' The Graphics to draw on: the AutoRedraw buffer, made on first use, or a new one for the
+    ''' window; ReleaseGraphics takes it back.
+    ''' </summary>
+    Protected Function AllocateGraphics(Optional ByVal defaultGraphics As Graphics = Nothing) As Graphics Implements IVB6ControlContainer.AllocateGraphics
+        If Not AutoRedraw Then Return CreateGraphics()
+        If AutoRedrawGraphics Is Nothing Then AutoRedrawGraphics = VB6Utils.CreateAutoRedrawBuffer(Me, AutoRedrawContext, AutoRedrawRect)
+        Return AutoRedrawGraphics.Graphics
+    End Function
 
     Protected Sub ReleaseGraphics(ByVal gr As Graphics)
         ' Every Graphics from AllocateGraphics must come back through here rather than be

@@ -112,7 +112,7 @@ Public Class VB6Frame
   End Property
 
 
-  Private Function IVB6ControlContainer_AllocateGraphics(defaultGraphics As Graphics) As Graphics Implements IVB6ControlContainer.AllocateGraphics
+  Private Function IVB6ControlContainer_AllocateGraphics(Optional defaultGraphics As Graphics = Nothing) As Graphics Implements IVB6ControlContainer.AllocateGraphics
     ' Interface calls are routed to the protected methods, so derived classes customize one
     ' place.
     Return Me.AllocateGraphics(defaultGraphics)
@@ -232,7 +232,7 @@ Public Class VB6Frame
   <Browsable(False)>
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
   <Obsolete("The ClipControls property isn't supported. Writing a True value to this property throws an exception.")>
-  Public Property ClipControls As Boolean Implements IVB6ControlContainer.ClipControls
+  Public Property ClipControls As Boolean
     Get
       Return False
     End Get
@@ -247,7 +247,7 @@ Public Class VB6Frame
   ''' <summary>
   ''' Forces a complete repaint of a form, frame, or picture box by invoking the Paint event.
   ''' </summary>
-  Public Shadows Sub Invalidate()
+  Public Shadows Sub Invalidate() Implements IVB6ControlContainer.Invalidate
     ' This only marks the frame invalid. Paint runs once messages are processed, not before this
     ' call returns.
     MyBase.Invalidate()

@@ -358,7 +358,7 @@ Public Class VB6Image
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property DataChanged As Boolean
+    Public Property DataChanged As Boolean Implements IVB6BoundControl.DataChanged
         Get
             Return m_DataChanged
         End Get
@@ -369,7 +369,7 @@ Public Class VB6Image
 
     <Category("Data")>
     <DefaultValue("")>
-    Public Property DataField As String
+    Public Property DataField As String Implements IVB6BoundControl.DataField
         Get
             Return m_DataField
         End Get
@@ -411,7 +411,7 @@ Public Class VB6Image
     <DefaultValue(GetType(Object), Nothing)>
     <TypeConverter(GetType(DataSourceConverter))>
     <Editor(GetType(DataSourceEditor), GetType(UITypeEditor))>
-    Public Property DataSource As Object
+    Public Property DataSource As Object Implements IVB6BoundControl.DataSource
         Get
             Return m_DataSource
         End Get

@@ -70,7 +70,7 @@ Public Class VB6Label
     <System.ComponentModel.Category("Behavior")> _
     <System.ComponentModel.Description("True if this control is part of the background and is willing to forward mouse events to transparent controls above it.")> _
     <System.ComponentModel.DefaultValue(False)> _
-    Public Property IsBackgroundControl() As Boolean
+    Public Property IsBackgroundControl() As Boolean Implements IVB6TransparentControl.IsBackgroundControl
         Get
             Return m_IsBackgroundControl
         End Get
@@ -603,7 +603,7 @@ Public Class VB6Label
     Private m_DataFormat As VB6StdDataFormat
     <System.ComponentModel.Browsable(False)> _
     <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat() As VB6StdDataFormat
+    Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' Created on first read, so the getter does not return Nothing, even after Nothing
             ' has been assigned.

@@ -796,7 +796,7 @@ Public Class VB6ListBox
 
   <Category("Data")>
   <DefaultValue("")>
-  Public Property DataMember As String
+  Public Property DataMember As String Implements IVB6BoundControl.DataMember
     Get
       Return m_DataMember
     End Get
@@ -814,7 +814,7 @@ Public Class VB6ListBox
   <Category("Data")>
   <TypeConverter(GetType(DataSourceConverter))>
   <Editor(GetType(DataSourceEditor), GetType(Drawing.Design.UITypeEditor))>
-  Public Property DataSource As Object
+  Public Property DataSource As Object Implements IVB6BoundControl.DataSource
     Get
       Return m_DataSource
     End Get
@@ -829,7 +829,7 @@ Public Class VB6ListBox
 
   <Browsable(False)>
   <DefaultValue("")>
-  Public Property DataFormatValues() As String
+  Public Property DataFormatValues() As String Implements IVB6BoundControl.DataFormatValues
     Get
       Return m_DataFormatValues
     End Get

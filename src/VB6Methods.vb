@@ -224,9 +224,8 @@ Public Module VB6Methods
         ' Nothing is never a date.
         If (value Is Nothing) Then Return False
 
-        Dim var6 = TryCast(value, VB6Variant)
         ' A VB6Variant is unwrapped so that IsDate sees the wrapped value and not the wrapper.
-        If (var6 Is Nothing = False) Then value = var6.Value
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
         Dim result As Boolean = IsDate(value)
 
         If (result = False) Then
@@ -354,9 +353,8 @@ Public Module VB6Methods
         ' inspected.
         If number = 0 OrElse VB6VariantMethods.IsNull6(character) Then Return ""
 
-        Dim var6 = TryCast(character, VB6Variant)
         ' Unwraps the VB6Variant and repeats the call with the inner value.
-        If (var6 Is Nothing = False) Then Return String6(number, var6.Value)
+        If TypeOf character Is VB6Variant Then Return String6(number, CType(character, VB6Variant).Value)
 
         If TypeOf character Is Integer Then
             ' An Integer is taken as a character code, so String6(3, 65) gives "AAA". For other
@@ -738,8 +736,7 @@ Public Module VB6Methods
             Return VariantType.Array Or VB6Variant.GetVarType(t.GetGenericArguments(0))
         End If
 
-        Dim created = TryCast(value, VB6Variant)
-        If created IsNot Nothing Then value = created.Value
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
 
         Return VB6Variant.GetVarType(value.GetType())
     End Function
@@ -754,8 +751,7 @@ Public Module VB6Methods
 
         Else
             ' Unwrap a VB6Variant before doing anything else
-            Dim var As VB6Variant = TryCast(value, VB6Variant)
-            If (var Is Nothing = False) Then Return TypeName6(var.Value)
+            If TypeOf value Is VB6Variant Then Return TypeName6(CType(value, VB6Variant).Value)
 
             ' In VB6 class instances were COM Objects, so we support that
             ' in this implementation too
@@ -836,8 +832,7 @@ Public Module VB6Methods
         ' IVB6Array is tested before unwrapping, because it isn't a .NET array.
         If value IsNot Nothing AndAlso TypeOf value Is IVB6Array Then Return True
 
-        Dim var6 = TryCast(value, VB6Variant)
-        If (var6 Is Nothing = False) Then value = var6.Value
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
 
         Return IsArray(value)
     End Function
@@ -846,8 +841,7 @@ Public Module VB6Methods
     ''' ReturnS a Boolean value indicating whether an expression is an error value.
     ''' </summary>
     Public Function IsError6(ByVal value As Object) As Boolean
-        Dim var = TryCast(value, VB6Variant)
-        If (var Is Nothing = False) Then value = var.Value
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
 
         Return IsError(value)
     End Function
@@ -857,8 +851,7 @@ Public Module VB6Methods
     '''  no value is currently assigned.
     ''' </summary>
     Public Function IsNothing6(ByVal value As Object) As Boolean
-        Dim var = TryCast(value, VB6Variant)
-        If (var Is Nothing = False) Then value = var.Value
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
 
         Return IsNothing(value)
     End Function
@@ -867,8 +860,7 @@ Public Module VB6Methods
     ''' Returns a Boolean value indicating whether an expression can be evaluated as a number.
     ''' </summary>
     Public Function IsNumeric6(ByVal value As Object) As Boolean
-        Dim var = TryCast(value, VB6Variant)
-        If (var Is Nothing = False) Then value = var.Value
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
 
         Return IsNumeric(value)
     End Function

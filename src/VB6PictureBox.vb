@@ -437,7 +437,7 @@ Partial Public Class VB6PictureBox
   End Sub
 
   ' The Change event is raised when the picture changes
-  Public Event Change As VB6EventHandler Implements IVB6BoundControl.Change
+  Public Event Change As VB6EventHandler
 
   Protected Overrides Sub OnBackgroundImageChanged(ByVal e As EventArgs)
     MyBase.OnBackgroundImageChanged(e)
@@ -534,13 +534,13 @@ Partial Public Class VB6PictureBox
 
   ' workaround to avoid serializing chunks of numbers in scale properties
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeScaleMode() As Boolean Implements IVB6ControlContainer.ShouldSerializeScaleMode
+  Public Function ShouldSerializeScaleMode() As Boolean
     ' ScaleMode is written only when it differs from the vbTwips default set in the constructor.
     Return ScaleMode <> ScaleModeConstants.vbTwips
   End Function
 
   <Category("Scale"), DefaultValue(CSng(0))> _
-  Public Property ScaleLeft() As Single Implements IVB6ControlContainer.ScaleLeft
+  Public Property ScaleLeft() As Single
     Get
       Return m_ScaleLeft
     End Get
@@ -556,14 +556,14 @@ Partial Public Class VB6PictureBox
 
   ' workaround to avoid serializing chunks of numbers in scale properties
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeScaleLeft() As Boolean Implements IVB6ControlContainer.ShouldSerializeScaleLeft
+  Public Function ShouldSerializeScaleLeft() As Boolean
     ' ScaleLeft and ScaleTop are written only for a user scale with a non-zero offset, so
     ' ordinary controls carry no scale values in designer code.
     Return ScaleMode = ScaleModeConstants.vbUser AndAlso ScaleLeft <> 0
   End Function
 
   <Category("Scale"), DefaultValue(0.0!)> _
-  Public Property ScaleTop() As Single Implements IVB6ControlContainer.ScaleTop
+  Public Property ScaleTop() As Single
     Get
       Return m_ScaleTop
     End Get
@@ -577,12 +577,12 @@ Partial Public Class VB6PictureBox
 
   ' workaround to avoid serializing chunks of numbers in scale properties
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeScaleTop() As Boolean Implements IVB6ControlContainer.ShouldSerializeScaleTop
+  Public Function ShouldSerializeScaleTop() As Boolean
     Return ScaleMode = ScaleModeConstants.vbUser AndAlso ScaleTop <> 0
   End Function
 
   <Category("Scale")> _
-  Public Property ScaleWidth() As Single Implements IVB6ControlContainer.ScaleWidth
+  Public Property ScaleWidth() As Single
     Get
       Return ClientRectangle.Width * RatioX
     End Get
@@ -599,14 +599,14 @@ Partial Public Class VB6PictureBox
 
   ' workaround to avoid serializing chunks of numbers in scale properties
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeScaleWidth() As Boolean Implements IVB6ControlContainer.ShouldSerializeScaleWidth
+  Public Function ShouldSerializeScaleWidth() As Boolean
     ' Width and height are written only for a user scale. For any other mode they follow from
     ' the control size and the mode ratio.
     Return ScaleMode = ScaleModeConstants.vbUser
   End Function
 
   <Category("Scale")> _
-  Public Property ScaleHeight() As Single Implements IVB6ControlContainer.ScaleHeight
+  Public Property ScaleHeight() As Single
     Get
       Return ClientRectangle.Height * RatioY
     End Get
@@ -620,7 +620,7 @@ Partial Public Class VB6PictureBox
 
   ' workaround to avoid serializing chunks of numbers in scale properties
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeScaleHeight() As Boolean Implements IVB6ControlContainer.ShouldSerializeScaleHeight
+  Public Function ShouldSerializeScaleHeight() As Boolean
     Return ScaleMode = ScaleModeConstants.vbUser
   End Function
 
@@ -662,7 +662,7 @@ Partial Public Class VB6PictureBox
   ' the receiving method (e.g. the Line or Circle method) invokes the ToPixelXXX
   ' methods to convert values before rendering graphics
   <VB6Annotation(GraphicMethod:=True)> _
-  Public Shadows Sub Scale(ByVal ParamArray args As Single()) Implements IVB6ControlContainer.Scale
+  Public Shadows Sub Scale(ByVal ParamArray args As Single())
     If args.Length = 0 Then
       ' if no argument, switch scale to twips
       SetUserScaleMode(ScaleModeConstants.vbTwips)
@@ -680,11 +680,11 @@ Partial Public Class VB6PictureBox
     End If
   End Sub
 
-  Public Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+  Public Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleX
     Return ScaleXY(width, fromScale, toScale, True)
   End Function
 
-  Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+  Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleY
     Return ScaleXY(height, fromScale, toScale, False)
   End Function
 
@@ -785,7 +785,7 @@ Partial Public Class VB6PictureBox
 
   ' AutoRedraw property
   <DefaultValue(False), Category("Behavior")> _
-  Public Property AutoRedraw() As Boolean Implements IVB6ControlContainer.AutoRedraw
+  Public Property AutoRedraw() As Boolean
     Get
       Return Me.m_AutoRedraw
     End Get
@@ -840,6 +840,16 @@ Partial Public Class VB6PictureBox
   End Sub
 
   ' the Graphics object shouldn't be released if the AutoRedraw is True
+  ''' <summary>
+  ''' The Graphics to draw on: the AutoRedraw buffer, made on first use, or a new one for the
+  ''' window; ReleaseGraphics takes it back.
+  ''' </summary>
+  Protected Function AllocateGraphics(Optional ByVal defaultGraphics As Graphics = Nothing) As Graphics Implements IVB6ControlContainer.AllocateGraphics
+    If Not AutoRedraw Then Return CreateGraphics()
+    If AutoRedrawGraphics Is Nothing Then AutoRedrawGraphics = VB6Utils.CreateAutoRedrawBuffer(Me, AutoRedrawContext, AutoRedrawRect)
+    Return AutoRedrawGraphics.Graphics
+  End Function
+
   Protected Sub ReleaseGraphics(ByVal gr As Graphics)
     ' Callers must pass every Graphics from AllocateGraphics back here and must not dispose it
     ' themselves. With AutoRedraw True the Graphics is kept and the Invalidate makes the new
@@ -860,7 +870,7 @@ Partial Public Class VB6PictureBox
 
   ' coordinates of last graphic method
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public Property CurrentX() As Single Implements IVB6ControlContainer.CurrentX
+  Public Property CurrentX() As Single
     Get
       Return m_CurrentX
     End Get
@@ -870,7 +880,7 @@ Partial Public Class VB6PictureBox
   End Property
 
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public Property CurrentY() As Single Implements IVB6ControlContainer.CurrentY
+  Public Property CurrentY() As Single
     Get
       Return m_CurrentY
     End Get
@@ -881,7 +891,7 @@ Partial Public Class VB6PictureBox
 
   ' DrawStyle property
   <DefaultValue(GetType(DrawStyleConstants), "0"), Category("Behavior")> _
-  Public Property DrawStyle() As DrawStyleConstants Implements IVB6ControlContainer.DrawStyle
+  Public Property DrawStyle() As DrawStyleConstants
     Get
       Return m_DrawStyle
     End Get
@@ -892,7 +902,7 @@ Partial Public Class VB6PictureBox
 
   ' DrawWidth property
   <DefaultValue(CShort(1)), Category("Behavior")> _
-  Public Property DrawWidth() As Short Implements IVB6ControlContainer.DrawWidth
+  Public Property DrawWidth() As Short
     Get
       Return m_DrawWidth
     End Get
@@ -903,7 +913,7 @@ Partial Public Class VB6PictureBox
   End Property
 
   <Localizable(True), Category("Behavior")> _
-  Public Property FillColor() As Color Implements IVB6ControlContainer.FillColor
+  Public Property FillColor() As Color
     Get
       Return m_FillColor
     End Get
@@ -913,13 +923,13 @@ Partial Public Class VB6PictureBox
   End Property
 
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeFillColor() As Boolean Implements IVB6ControlContainer.ShouldSerializeFillColor
+  Public Function ShouldSerializeFillColor() As Boolean
     Return Not FillColor.Equals(Color.Black)
   End Function
 
   ' FillStyle property
   <DefaultValue(GetType(FillStyleConstants), "1"), Category("Behavior")> _
-  Public Property FillStyle() As FillStyleConstants Implements IVB6ControlContainer.FillStyle
+  Public Property FillStyle() As FillStyleConstants
     Get
       Return m_FillStyle
     End Get
@@ -929,7 +939,7 @@ Partial Public Class VB6PictureBox
   End Property
 
   <EditorBrowsable(EditorBrowsableState.Never)> _
-  Public Function ShouldSerializeFillStyle() As Boolean Implements IVB6ControlContainer.ShouldSerializeFillStyle
+  Public Function ShouldSerializeFillStyle() As Boolean
     Return FillStyle <> FillStyleConstants.vbFSTransparent
   End Function
 #End Region
@@ -937,7 +947,7 @@ Partial Public Class VB6PictureBox
 #Region "Methods for Forms, PictureBoxes and UserControls (1)"
 
   ' the Cls method clears both the buffered and unbuffered graphics
-  Public Sub Cls() Implements IVB6ControlContainer.Cls
+  Public Sub Cls()
     ' With AutoRedraw True the buffer itself is erased. With AutoRedraw False only the screen is
     ' cleared and any buffer left from earlier persistent drawing is painted back.
     ClearGraphics(Not AutoRedraw)
@@ -954,7 +964,7 @@ Partial Public Class VB6PictureBox
                     Optional ByVal color As Object = Nothing, _
                     Optional ByVal arcStart As Double = 0, _
                     Optional ByVal arcEnd As Double = 2 * Math.PI, _
-                    Optional ByVal aspect As Single = 1) Implements IVB6ControlContainer.Circle
+                    Optional ByVal aspect As Single = 1)
 
     ' use the current ForeColor property as the default color for lines
     If color Is Nothing Then color = ForeColor
@@ -1086,7 +1096,7 @@ Partial Public Class VB6PictureBox
   ' overload that draws from the current position
   <VB6Annotation(GraphicMethod:=True)> _
   Public Sub Line(ByVal options As GraphicsOptions, ByVal x2 As Single, ByVal y2 As Single, _
-          Optional ByVal color As Integer = &H80000000I) Implements IVB6ControlContainer.Line
+          Optional ByVal color As Integer = &H80000000I)
     ' convert the Step flag into the Step2 flag
     If (options And GraphicsOptions.Step) <> 0 Then
       ' In this overload the start is CurrentX and CurrentY, so Step has to apply to the end
@@ -1099,7 +1109,7 @@ Partial Public Class VB6PictureBox
   ' the Line method includes the code for the PSet method, too
   <VB6Annotation(GraphicMethod:=True)> _
   Public Sub Line(ByVal options As GraphicsOptions, ByVal x1 As Single, ByVal y1 As Single, _
-          ByVal x2 As Single, ByVal y2 As Single, Optional ByVal color As Object = Nothing) Implements IVB6ControlContainer.Line
+          ByVal x2 As Single, ByVal y2 As Single, Optional ByVal color As Object = Nothing)
 
     ' use the current ForeColor property as the default color for lines
     If color Is Nothing Then color = ForeColor
@@ -1158,7 +1168,7 @@ Partial Public Class VB6PictureBox
   End Sub
 
   <VB6Annotation(GraphicMethod:=True)> _
-  Public Sub PSet(ByVal options As GraphicsOptions, ByVal x As Single, ByVal y As Single, Optional ByVal color As Object = Nothing) Implements IVB6ControlContainer.PSet
+  Public Sub PSet(ByVal options As GraphicsOptions, ByVal x As Single, ByVal y As Single, Optional ByVal color As Object = Nothing)
     ' PSet method is implemented with a special call to the Line method: a line as long as
     ' the current DrawWidth, starting at the given point
     Dim drawWidth2 As Single = FromPixelsX(Me.DrawWidth, True)
@@ -1170,7 +1180,7 @@ Partial Public Class VB6PictureBox
 
 
   ' retrieve the color of a pixel at a given coordinate 
-  Public Function Point(ByVal x As Single, ByVal y As Single) As Integer Implements IVB6ControlContainer.Point
+  Public Function Point(ByVal x As Single, ByVal y As Single) As Integer
     Dim pt As Point = ScaleCoordsToPixels(x, y)
     Dim gr As Graphics = AllocateGraphics(Nothing)
     ' the hDC must be released before retrieving the color 
@@ -1188,7 +1198,7 @@ Partial Public Class VB6PictureBox
 
 #Region "Print methods"
 
-  Public Sub PrintLine(ByVal ParamArray arguments As Object()) Implements IVB6ControlContainer.PrintLine
+  Public Sub PrintLine(ByVal ParamArray arguments As Object())
     Print(arguments)
     ' MyClass makes the trailing CrLf go through this class's Print even if a derived class
     ' overrides it, which ends the line and resets CurrentX to ScaleLeft.
@@ -1199,7 +1209,7 @@ Partial Public Class VB6PictureBox
   ' - Tab(n) and Spc(n) functions move CurrentX
   ' - string is analyzed and linefeed and tab chars are correctly handled
   <VB6Annotation(GraphicMethod:=True)> _
-  Public Sub Print(ByVal ParamArray arguments As Object()) Implements IVB6ControlContainer.Print
+  Public Sub Print(ByVal ParamArray arguments As Object())
     Dim gr As Graphics = AllocateGraphics(Nothing)
     Dim strFormat As New StringFormat(StringFormatFlags.FitBlackBox)
     strFormat.LineAlignment = StringAlignment.Near
@@ -1303,12 +1313,12 @@ Partial Public Class VB6PictureBox
 #End Region
 
 #Region "Methods for Forms, PictureBoxes and UserControls (2)"
-  Public Sub PaintPicture(ByVal picture As Image, ByVal x1 As Single, ByVal y1 As Single, Optional ByVal width1 As Single = Single.MinValue, Optional ByVal height1 As Single = Single.MinValue, Optional ByVal x2 As Single = 0, Optional ByVal y2 As Single = 0, Optional ByVal width2 As Single = -1, Optional ByVal height2 As Single = -1, Optional ByVal opcode As DrawModeConstants = DrawModeConstants.vbNop) Implements IVB6ControlContainer.PaintPicture
+  Public Sub PaintPicture(ByVal picture As Image, ByVal x1 As Single, ByVal y1 As Single, Optional ByVal width1 As Single = Single.MinValue, Optional ByVal height1 As Single = Single.MinValue, Optional ByVal x2 As Single = 0, Optional ByVal y2 As Single = 0, Optional ByVal width2 As Single = -1, Optional ByVal height2 As Single = -1, Optional ByVal opcode As DrawModeConstants = DrawModeConstants.vbNop)
     If picture Is Nothing Then Return
     Dim gr As Graphics = AllocateGraphics(Nothing)
     ' For this control the value is always True. It is passed as ignoreMenu, so destination and
     ' source points get no main menu offset.
-    Dim useMenuHeight As Boolean = TypeOf Me IsNot VB6Form
+    Dim useMenuHeight As Boolean = TypeOf CObj(Me) IsNot VB6Form
     ' NOTE: preliminary implementation that handles only Forms and VB.PictureBoxes
     Dim ptDest As Point = ScaleCoordsToPixels(x1, y1, , useMenuHeight)
     Dim ptSource As Point = ScaleCoordsToPixels(x2, y2, , useMenuHeight)
@@ -1351,7 +1361,7 @@ Partial Public Class VB6PictureBox
 
   ' return the width of a text expressed in the current scale
   ' wordwrap isn't handled
-  Public Function TextWidth(ByVal text As String) As Single Implements IVB6ControlContainer.TextWidth
+  Public Function TextWidth(ByVal text As String) As Single
     Dim maxWidthPixels As Single = 0
     ' Only Cr and CrLf split lines here. A lone Lf stays inside a line, unlike in PrintString.
     Dim lines As String() = System.Text.RegularExpressions.Regex.Split(text, "\r\n?")
@@ -1380,7 +1390,7 @@ Partial Public Class VB6PictureBox
   End Function
 
   ' return the height of a text expressed in the current scale
-  Public Function TextHeight(ByVal text As String) As Single Implements IVB6ControlContainer.TextHeight
+  Public Function TextHeight(ByVal text As String) As Single
     ' see comments above for TextWidth function
     Dim heightPixels As Single = 0
     Dim lines As String() = System.Text.RegularExpressions.Regex.Split(text, "\r\n?")
@@ -1403,7 +1413,7 @@ Partial Public Class VB6PictureBox
   End Function
 
   ' after changing the background color at run time, the control's content is cleared
-  Public Overrides Property BackColor() As Color Implements IVB6ControlContainer.BackColor
+  Public Overrides Property BackColor() As Color
     Get
       Return MyBase.BackColor
     End Get
@@ -1416,14 +1426,14 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
 
-  Public Function ShouldSerializeBackColor() As Boolean Implements IVB6ControlContainer.ShouldSerializeBackColor
+  Public Function ShouldSerializeBackColor() As Boolean
     ' BackColor is always written by the designer, even when it matches the default.
     Return True
   End Function
 
   ' foreground color
   ' this property is used by the drawing methods Circle, Line, Print, and PSet
-  Public Overrides Property ForeColor() As Color Implements IVB6ControlContainer.ForeColor
+  Public Overrides Property ForeColor() As Color
     Get
       Return m_ForeColor
     End Get
@@ -1435,7 +1445,7 @@ Partial Public Class VB6PictureBox
   End Property
 
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public ReadOnly Property hWnd() As Integer Implements IVB6ControlContainer.hWnd
+  Public ReadOnly Property hWnd() As Integer
     Get
       ' Reading Handle creates the window if it has not been created yet.
       Return Me.Handle.ToInt32()
@@ -1445,7 +1455,7 @@ Partial Public Class VB6PictureBox
 
 #Region "Keyboard and mouse properties, methods, and events"
 
-  Public Shadows Event KeyDown As VB6KeyEventHandler Implements IVB6ControlContainer.KeyDown
+  Public Shadows Event KeyDown As VB6KeyEventHandler
 
   Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
     MyBase.OnKeyDown(e)
@@ -1453,14 +1463,14 @@ Partial Public Class VB6PictureBox
     VB6Utils.DispatchKeyEvent(Me, "KeyDown", e.KeyCode)
   End Sub
 
-  Public Shadows Event KeyUp As VB6KeyEventHandler Implements IVB6ControlContainer.KeyUp
+  Public Shadows Event KeyUp As VB6KeyEventHandler
 
   Protected Overrides Sub OnKeyUp(ByVal e As KeyEventArgs)
     MyBase.OnKeyUp(e)
     VB6Utils.DispatchKeyEvent(Me, "KeyUp", e.KeyCode)
   End Sub
 
-  Public Shadows Event KeyPress As VB6KeyPressEventHandler Implements IVB6ControlContainer.KeyPress
+  Public Shadows Event KeyPress As VB6KeyPressEventHandler
 
   Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
     MyBase.OnKeyPress(e)
@@ -1518,7 +1528,7 @@ Partial Public Class VB6PictureBox
   End Sub
 
   ' bring the control to front (0) or send it to back (any other value)
-  Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6ControlContainer.ZOrder
+  Public Sub ZOrder(Optional ByVal position As Integer = 0)
     If position = 0 Then
       BringToFront()
     Else
@@ -1530,7 +1540,7 @@ Partial Public Class VB6PictureBox
 #Region "Font shadowed properties"
   ' NOTE: link to the Font object
   <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-  Public Property FontName() As String Implements IVB6ControlContainer.FontName
+  Public Property FontName() As String
     Get
       Return MyBase.Font.Name
     End Get
@@ -1543,7 +1553,7 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public Property FontSize() As Single Implements IVB6ControlContainer.FontSize
+  Public Property FontSize() As Single
     Get
       Return MyBase.Font.Size
     End Get
@@ -1554,7 +1564,7 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public Property FontBold() As Boolean Implements IVB6ControlContainer.FontBold
+  Public Property FontBold() As Boolean
     Get
       Return Font.Bold
     End Get
@@ -1563,7 +1573,7 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public Property FontItalic() As Boolean Implements IVB6ControlContainer.FontItalic
+  Public Property FontItalic() As Boolean
     Get
       Return Font.Italic
     End Get
@@ -1572,7 +1582,7 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
   <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-  Public Property FontStrikethru() As Boolean Implements IVB6ControlContainer.FontStrikethru
+  Public Property FontStrikethru() As Boolean
     Get
       Return Font.Strikeout
     End Get
@@ -1581,7 +1591,7 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-  Public Property FontUnderline() As Boolean Implements IVB6ControlContainer.FontUnderline
+  Public Property FontUnderline() As Boolean
     Get
       Return Font.Underline
     End Get
@@ -1590,7 +1600,7 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
   <VB6Annotation(WarningID:=VB6WarningID.FontTransparent), Browsable(False), Obsolete("FontTransparent property isn't supported. Assigning False to this property throws an exception."), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-  Public Property FontTransparent() As Boolean Implements IVB6ControlContainer.FontTransparent
+  Public Property FontTransparent() As Boolean
     Get
       Return True
     End Get
@@ -1629,35 +1639,35 @@ Partial Public Class VB6PictureBox
     End Set
   End Property
 
-  Public Shadows Event Click As VB6EventHandler Implements IVB6ControlContainer.Click
+  Public Shadows Event Click As VB6EventHandler
 
   Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
     MyBase.OnMouseClick(e)
     VB6EventDispatcher.Raise(Me, "Click")
   End Sub
 
-  Public Event DblClick As VB6EventHandler Implements IVB6ControlContainer.DblClick
+  Public Event DblClick As VB6EventHandler
 
   Protected Overrides Sub OnMouseDoubleClick(ByVal e As MouseEventArgs)
     MyBase.OnMouseDoubleClick(e)
     VB6EventDispatcher.Raise(Me, "DblClick")
   End Sub
 
-  Public Shadows Event MouseDown As VB6MouseEventHandler Implements IVB6ControlContainer.MouseDown
+  Public Shadows Event MouseDown As VB6MouseEventHandler
 
   Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
     MyBase.OnMouseDown(e)
     VB6Utils.DispatchMouseEvent(Me, e, "MouseDown")
   End Sub
 
-  Public Shadows Event MouseUp As VB6MouseEventHandler Implements IVB6ControlContainer.MouseUp
+  Public Shadows Event MouseUp As VB6MouseEventHandler
 
   Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
     MyBase.OnMouseUp(e)
     VB6Utils.DispatchMouseEvent(Me, e, "MouseUp")
   End Sub
 
-  Public Shadows Event MouseMove As VB6MouseEventHandler Implements IVB6ControlContainer.MouseMove
+  Public Shadows Event MouseMove As VB6MouseEventHandler
 
   Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
     MyBase.OnMouseMove(e)
@@ -1670,25 +1680,25 @@ Partial Public Class VB6PictureBox
 #Region "Focus-related methods and events"
 
   ' wrapper for the Focus method
-  Public Sub SetFocus() Implements IVB6ControlContainer.SetFocus
+  Public Sub SetFocus()
     Focus()
   End Sub
 
-  Public Shadows Event GotFocus As VB6EventHandler Implements IVB6ControlContainer.GotFocus
+  Public Shadows Event GotFocus As VB6EventHandler
 
   Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
     MyBase.OnGotFocus(e)
     VB6EventDispatcher.Raise(Me, "GotFocus")
   End Sub
 
-  Public Shadows Event LostFocus As VB6EventHandler Implements IVB6ControlContainer.LostFocus
+  Public Shadows Event LostFocus As VB6EventHandler
 
   Protected Overrides Sub OnLostFocus(ByVal e As EventArgs)
     MyBase.OnLostFocus(e)
     VB6EventDispatcher.Raise(Me, "LostFocus")
   End Sub
 
-  Public Event Validate As VB6CancelEventHandler Implements IVB6ControlContainer.Validate
+  Public Event Validate As VB6CancelEventHandler
 
   Protected Overrides Sub OnValidating(ByVal e As CancelEventArgs)
     MyBase.OnValidating(e)
@@ -1700,7 +1710,7 @@ Partial Public Class VB6PictureBox
 #Region "shadowed properties"
   ' property not supported by .NET 
   <VB6Annotation(WarningID:=VB6WarningID.ClipControls), Browsable(False), Obsolete("The ClipControls property isn't supported. Writing a True value to this property throws an exception."), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-  Public Property ClipControls() As Boolean Implements IVB6ControlContainer.ClipControls
+  Public Property ClipControls() As Boolean
     Get
       Return False
     End Get
@@ -1727,7 +1737,7 @@ Partial Public Class VB6PictureBox
   End Property
 
   <VB6Annotation(WarningID:=VB6WarningID.HasDC), Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Obsolete("The HasDC property isn't supported and always returns False.")> _
-  Public ReadOnly Property HasDC() As Boolean Implements IVB6ControlContainer.HasDC
+  Public ReadOnly Property HasDC() As Boolean
     Get
       Return False
     End Get
@@ -1735,7 +1745,7 @@ Partial Public Class VB6PictureBox
 
   ' NOTE: property partially supported in .NET
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False), VB6Annotation(WarningID:=VB6WarningID.hDC)> _
-  Public ReadOnly Property hDC() As Integer Implements IVB6ControlContainer.hDC
+  Public ReadOnly Property hDC() As Integer
     Get
       ' The DC is created lazily and stays held until ReleaseHdc is called or the control is
       ' disposed. Each call after the first returns the same cached value.

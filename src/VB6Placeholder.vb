@@ -31,14 +31,14 @@ Public Class VB6Placeholder
     ''' <summary>
     ''' Not saved by the designer or shown in the grid; the index is computed on each read.
     ''' </summary>
-    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), ComponentModel.Browsable(False)> _
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), System.ComponentModel.Browsable(False)> _
     Public ReadOnly Property Index() As Short Implements IVB6Component.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
     End Property
 
-    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), ComponentModel.Browsable(False)> _
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), System.ComponentModel.Browsable(False)> _
     Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
@@ -48,7 +48,7 @@ Public Class VB6Placeholder
         End Set
     End Property
 
-    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), ComponentModel.Browsable(False)> _
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), System.ComponentModel.Browsable(False)> _
     Public Shadows ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)

@@ -195,7 +195,7 @@ Public Class VB6ProgressBar : Inherits ProgressBar : Implements IVB6Control
     <Browsable(False)> _
     Public Property BorderStyle() As Integer
         Get
-            Return CInt(FixedBorderStyle.FixedSingle)
+            Return CInt(System.Windows.Forms.BorderStyle.FixedSingle)
         End Get
         Set(ByVal value As Integer)
             ' 1 matches the value returned by the getter, so migrated code that assigns the legacy

@@ -113,7 +113,7 @@ Public Class VB6SSTab
         Return CInt(ScaleX(x, , 3))
     End Function
 
-    Private Function ToPixelsX1(x As Single, isSize As Boolean) As Integer Implements IVB6ControlContainer.ToPixelsX
+    Private Function ToPixelsX1(x As Single, Optional isSize As Boolean = False) As Integer Implements IVB6ControlContainer.ToPixelsX
         Return ToPixelsX(x, isSize)
     End Function
 
@@ -121,7 +121,7 @@ Public Class VB6SSTab
         Return CInt(ScaleY(y, , 3))
     End Function
 
-    Private Function ToPixelsY1(y As Single, isSize As Boolean, ignoreMenu As Boolean) As Integer Implements IVB6ControlContainer.ToPixelsY
+    Private Function ToPixelsY1(y As Single, Optional isSize As Boolean = False, Optional ignoreMenu As Boolean = False) As Integer Implements IVB6ControlContainer.ToPixelsY
         Return ToPixelsY(y, isSize, ignoreMenu)
     End Function
 
@@ -131,7 +131,7 @@ Public Class VB6SSTab
         Return ScaleX(x, 3)
     End Function
 
-    Private Function FromPixelsX1(x As Integer, isSize As Boolean) As Single Implements IVB6ControlContainer.FromPixelsX
+    Private Function FromPixelsX1(x As Integer, Optional isSize As Boolean = False) As Single Implements IVB6ControlContainer.FromPixelsX
         Return FromPixelsX(x, isSize)
     End Function
 
@@ -139,7 +139,7 @@ Public Class VB6SSTab
         Return ScaleY(y, 3)
     End Function
 
-    Private Function FromPixelsY1(y As Integer, isSize As Boolean, ignoreMenu As Boolean) As Single Implements IVB6ControlContainer.FromPixelsY
+    Private Function FromPixelsY1(y As Integer, Optional isSize As Boolean = False, Optional ignoreMenu As Boolean = False) As Single Implements IVB6ControlContainer.FromPixelsY
         Return FromPixelsY(y, isSize, ignoreMenu)
     End Function
 
@@ -616,7 +616,7 @@ Public Class VB6SSTab
     ''' This cached list is rebuilt through VB6Utils.GetTransparentControls from Controls.
     ''' </summary>
     Private m_TransparentControls As List(Of Control)
-    Protected Friend Property TransparentControls As List(Of Control)
+    Protected Friend Property TransparentControls As List(Of Control) Implements IVB6ControlContainer.TransparentControls
         Get
             Return VB6Utils.GetTransparentControls(m_TransparentControls, Me.Controls)
         End Get

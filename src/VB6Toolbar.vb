@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports DorteTia.VB6Library.Events
-Imports MSComctlLib
+Imports DorteTia.VB6Library.MSComctlLib
 Imports VBRUN
 
 ''' <exclude />

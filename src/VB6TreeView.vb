@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports DorteTia.VB6Library.Events
-Imports MSComctlLib
+Imports DorteTia.VB6Library.MSComctlLib
 Imports VBRUN
 
 ''' <include file="DocImg.xml" path="Doc/TreeView/TV_TreeView/*"/>

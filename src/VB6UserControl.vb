@@ -387,7 +387,7 @@ Partial Public Class VB6UserControl
 
     ''' <summary>Returns the collection of "lightweight" child control objects.</summary>
     <EditorBrowsable(EditorBrowsableState.Never), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)>
-    Friend Overloads Property LightweightControls As List(Of VB6LightweightControl) Implements IVB6ControlContainer.LightweightControls
+    Friend Overloads Property LightweightControls As List(Of VB6LightweightControl) Implements IVB6ComponentContainer.LightweightControls
         Get
             ' Built on first use and cached. Assigning Nothing forces a rebuild the next time
             ' it is read.
@@ -624,7 +624,7 @@ Partial Public Class VB6UserControl
     End Function
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Image As Image Implements IVB6ControlContainer.Image
+    Public ReadOnly Property Image As Image
         Get
             ' AutoRedraw is forced on for the copy and restored afterwards.
             Dim result As Bitmap
@@ -1108,7 +1108,7 @@ Partial Public Class VB6UserControl
 
     ' Emulates the Left property, which must be always in twips
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Left() As Single Implements IVB6ControlContainer.Left
+    Public Overloads Property Left() As Single
         Get
             Return VB6Utils.FromPixelX(Me, MyBase.Left)
         End Get
@@ -1118,7 +1118,7 @@ Partial Public Class VB6UserControl
     End Property
     ' Emulates the Top property, which must be always in twips
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Top() As Single Implements IVB6ControlContainer.Top
+    Public Overloads Property Top() As Single
         Get
             Return VB6Utils.FromPixelY(Me, MyBase.Top)
         End Get
@@ -1129,7 +1129,7 @@ Partial Public Class VB6UserControl
 
     ' Emulates the .NET Width property honoring the current ScaleMode property setting
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Width() As Single Implements IVB6ControlContainer.Width
+    Public Overloads Property Width() As Single
         Get
             Return VB6Utils.FromPixelX(Me, MyBase.Width, True)
         End Get
@@ -1139,7 +1139,7 @@ Partial Public Class VB6UserControl
     End Property
     ' Emulates the .NET Height property honoring the current ScaleMode property setting
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Height() As Single Implements IVB6ControlContainer.Height
+    Public Overloads Property Height() As Single
         Get
             Return VB6Utils.FromPixelY(Me, MyBase.Height, True)
         End Get
@@ -1344,10 +1344,10 @@ Partial Public Class VB6UserControl
     End Sub
 
     ' Converts between ScaleMode.
-    Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleX
         Return ScaleXY(width, fromScale, toScale, True)
     End Function
-    Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleY
         Return ScaleXY(height, fromScale, toScale, False)
     End Function
     ''' <summary>
@@ -1495,6 +1495,16 @@ Partial Public Class VB6UserControl
 
     'Releases the graphic allocated by AllocateGraphics
     'REMARK: the HDC is no longer valid after calling this method
+    ''' <summary>
+    ''' The Graphics to draw on: the AutoRedraw buffer, made on first use, or a new one for the
+    ''' window; ReleaseGraphics takes it back.
+    ''' </summary>
+    Protected Function AllocateGraphics(Optional ByVal defaultGraphics As Graphics = Nothing) As Graphics Implements IVB6ControlContainer.AllocateGraphics
+        If Not AutoRedraw Then Return CreateGraphics()
+        If AutoRedrawGraphics Is Nothing Then AutoRedrawGraphics = VB6Utils.CreateAutoRedrawBuffer(Me, AutoRedrawContext, AutoRedrawRect)
+        Return AutoRedrawGraphics.Graphics
+    End Function
+
     Protected Sub ReleaseGraphics(ByVal gr As Graphics) Implements IVB6ControlContainer.ReleaseGraphics
         ' With AutoRedraw, the Graphics is not disposed. The control is only invalidated, so
         ' OnPaint copies AutoRedrawGraphics to the screen. Without AutoRedraw the Graphics is
@@ -2026,7 +2036,7 @@ Partial Public Class VB6UserControl
 
     'in .NET FontName is a property of the font, not directly of the control
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontName As String Implements IVB6ControlContainer.FontName
+    Public Property FontName As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -2040,7 +2050,7 @@ Partial Public Class VB6UserControl
 
     'Set the font size
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontSize As Single Implements IVB6ControlContainer.FontSize
+    Public Property FontSize As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -2052,7 +2062,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontBold As Boolean Implements IVB6ControlContainer.FontBold
+    Public Property FontBold As Boolean
         Get
             Return MyBase.Font.Bold
         End Get
@@ -2062,7 +2072,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontItalic As Boolean Implements IVB6ControlContainer.FontItalic
+    Public Property FontItalic As Boolean
         Get
             Return MyBase.Font.Italic
         End Get
@@ -2072,7 +2082,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontStrikethru As Boolean Implements IVB6ControlContainer.FontStrikethru
+    Public Property FontStrikethru As Boolean
         Get
             Return MyBase.Font.Strikeout
         End Get
@@ -2082,7 +2092,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)>
-    Public Property FontUnderline As Boolean Implements IVB6ControlContainer.FontUnderline
+    Public Property FontUnderline As Boolean
         Get
             Return MyBase.Font.Underline
         End Get
@@ -2094,7 +2104,7 @@ Partial Public Class VB6UserControl
     ' This property is unsupported because it's always True and an exception is thrown any time it's assigned to False.
     <VB6Annotation(WarningID:=VB6WarningID.FontTransparent), System.Obsolete("FontTransparent property isn't supported. Assigning False to this property throws an exception."),
         DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)>
-    Public Property FontTransparent As Boolean Implements IVB6ControlContainer.FontTransparent
+    Public Property FontTransparent As Boolean
         Get
             Return True
         End Get
@@ -2106,7 +2116,7 @@ Partial Public Class VB6UserControl
     ' This property is unsupported because it's always Nothing and an exception is thrown any time it's assigned to a non-Nothing value.
     <VB6Annotation(WarningID:=VB6WarningID.Palette), System.Obsolete("The Palette property isn't supported. Assigning a non-Nothing value to this property throws an exception."),
       DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)>
-    Public Property Palette As Image Implements IVB6ControlContainer.Palette
+    Public Property Palette As Image
         Get
             Return Nothing
         End Get

@@ -655,7 +655,7 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
 
     <DefaultValue("")> _
     <Category("Data")> _
-    Public Overloads Property DataField() As String
+    Public Overloads Property DataField() As String Implements IVB6BoundControl.DataField
         Get
             Return m_DataField
         End Get
@@ -667,7 +667,7 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
     Private m_DataField As String = ""
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property DataFormat() As VB6StdDataFormat
+    Public Overloads Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' The getter never returns Nothing. A format is created on first read, even after
             ' Nothing was assigned.
@@ -682,7 +682,7 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
 
     <Category("Data")> _
     <DefaultValue("")> _
-    Public Overloads Property DataMember() As String
+    Public Overloads Property DataMember() As String Implements IVB6BoundControl.DataMember
         Get
             Return m_DataMember
         End Get
@@ -697,7 +697,7 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
     <TypeConverter(GetType(DataSourceConverter))> _
     <DefaultValue(GetType(Object), Nothing)> _
     <Editor(GetType(DataSourceEditor), GetType(UITypeEditor))> _
-    Public Overloads Property DataSource() As Object
+    Public Overloads Property DataSource() As Object Implements IVB6BoundControl.DataSource
         Get
             Return m_DataSource
         End Get
@@ -710,7 +710,7 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
 
     <DefaultValue("")> _
     <Browsable(False)> _
-    Public Overloads Property DataFormatValues() As String
+    Public Overloads Property DataFormatValues() As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return m_DataFormatValues
         End Get

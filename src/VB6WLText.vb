@@ -289,7 +289,7 @@ Public Class VB6WLText
     ''' Gets or sets a value that binds a control to a specific field when used with a Data control.
     ''' </summary>
     <Category("Data"), DefaultValue("")> _
-    Public Property DataField() As String
+    Public Property DataField() As String Implements IVB6BoundControl.DataField
         Get
             Return (m_DataField)
         End Get
@@ -304,7 +304,7 @@ Public Class VB6WLText
     ''' This property is used by unbound controls in conjunction with the DataChanged, DataField, and DataSource properties.
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat() As VB6StdDataFormat
+    Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' Created on first read, so the getter never returns Nothing, even after Nothing was
             ' assigned.
@@ -322,7 +322,7 @@ Public Class VB6WLText
     ''' Specifies which data member to bind to when the DataSource property refers to a DataSet object (an ADO recordset or RDO result set).
     ''' </summary>
     <Category("Data"), DefaultValue("")> _
-    Public Property DataMember() As String
+    Public Property DataMember() As String Implements IVB6BoundControl.DataMember
         Get
             Return (m_DataMember)
         End Get
@@ -354,7 +354,7 @@ Public Class VB6WLText
 
     <Browsable(False)> _
     <DefaultValue("")> _
-    Property DataFormatValues() As String
+    Property DataFormatValues() As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return m_DataFormatValues
         End Get
