@@ -15,7 +15,7 @@ Partial Public Class VB6Folders
     Friend Sub New(path As String)
         FolderPath = path
         For Each folderName In IO.Directory.GetDirectories(path)
-            Add(folderName, New VB6Folder(folderName))
+            MyBase.Add(folderName, New VB6Folder(folderName))
         Next
     End Sub
 
