@@ -361,10 +361,10 @@ Public Class VB6Array(Of T)
     ''' Should be overridden by derived class.
     ''' </summary>
     Protected Overridable Function GetItemIndex(ByVal index As Int32, Optional ByVal reading As Boolean = False) As Int32
-        If Me.Rank <> 1 Then
+        If Me.Rank <> 1 Or index < LBound1 Or index > UBound1 Then
             Err.Raise(9)
         End If
-        ' For rank 1 the index is only shifted: index 7 with LBound1 5 maps to slot 2.
+        ' The index is shifted: index 7 with LBound1 5 maps to slot 2.
         Return index - lBound1
     End Function
 

@@ -14,9 +14,9 @@ Public NotInheritable Class VB6Utils
             Return System.Drawing.SystemColors.ControlText
         ElseIf value < &H80000000& Then
             ' OLE stores &H00BBGGRR while FromArgb reads &HAARRGGBB, so red and blue swap:
-            ' &H123456 becomes &H563412.
+            ' &H123456 becomes &H563412, and the colour is opaque.
             Dim argb As Integer = (value And &HFF00&) Or ((value \ (2 ^ 16)) And &HFF) Or ((value And &HFF) * (2 ^ 16))
-            Return Color.FromArgb(argb)
+            Return Color.FromArgb(255, Color.FromArgb(argb))
         Else
             value = value And Not &H80000000&
             Return Color.FromKnownColor(CType(value, KnownColor))

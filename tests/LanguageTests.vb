@@ -1,0 +1,83 @@
+Public Class LanguageTests
+
+    <Fact>
+    Public Sub StringAndConversionFunctions()
+        Assert.Equal(" 42", Str6(42))
+        Assert.Equal("-3.5", Str6(-3.5))
+        Assert.Equal("00042.50", Format6(42.5, "00000.00"))
+        Dim wide As String = StrConv6("AB", VBA.VbStrConv.vbUnicode)
+        Assert.Equal("A" & ChrW(0) & "B" & ChrW(0), wide)
+        Assert.Equal("AB", StrConv6(wide, VBA.VbStrConv.vbFromUnicode))
+        Assert.Equal("HELLO", StrConv6("hello", VBA.VbStrConv.vbUpperCase))
+        Assert.True(IsDate6("2024-02-29"))
+        Assert.False(IsDate6("2023-02-29"))
+        Assert.Equal(#2/29/2024#, CDate6("2024-02-29"))
+        Assert.True(IsNumeric6(CVar6("12.5")))
+        Assert.Equal("String", TypeName6(CVar6("x")))
+        Assert.Equal(VariantType.Integer, VarType6(CVar6(5)))
+    End Sub
+
+    <Fact>
+    Public Sub NullPropagatesAndEmptyIsBlank()
+        Assert.Same(DBNull.Value, Concat6(Null6(), Null6()))
+        Assert.Equal("ab", Concat6("a", Null6(), "b"))
+        ' A comparison with Null is False, so an If takes its Else path.
+        Assert.Equal(False, Equal6(Null6(), 1))
+        Assert.Equal(False, NotEqual6(Null6(), 1))
+        Assert.Equal(True, Equal6("1", 1))
+        Assert.True(IsNull6(Null6()))
+        Assert.True(IsEmpty6(Nothing))
+        Assert.Equal("", CStr6(Nothing))
+        Assert.Equal("", FixNullString6(Nothing))
+    End Sub
+
+    ''' <summary>
+    ''' The VB error number an action raises, or 0.
+    ''' </summary>
+    Friend Shared Function ErrorNumber(ByVal action As Action) As Integer
+        Try
+            action()
+            Return 0
+        Catch ex As Exception
+            Return Err.Number
+        End Try
+    End Function
+
+    Private Shared Function Null6() As Object
+        Return DBNull.Value
+    End Function
+
+    <Fact>
+    Public Sub ArraysKeepTheirLowerBound()
+        Dim arr As New VB6Array(Of Integer)(5, 7)
+        arr(5) = 50
+        arr(7) = 70
+        Assert.Equal(5, LBound6(arr))
+        Assert.Equal(7, UBound6(arr))
+        RedimPreserve6(arr, 5, 9)
+        Assert.Equal(70, arr(7))
+        Assert.Equal(9, UBound6(arr))
+        Assert.Equal(9, ErrorNumber(Sub() arr(4) = 1))
+        Assert.Equal(9, ErrorNumber(Sub() arr(10) = 1))
+        Erase6(arr)
+        Assert.Equal(0, arr(5))
+    End Sub
+
+    <Fact>
+    Public Sub ColourHelpersUseOleOrder()
+        Assert.Equal(Color.FromArgb(255, 1, 2, 3), RGB6(1, 2, 3))
+        Assert.Equal(Color.FromArgb(255, &H56, &H34, &H12), FromOleColor6(&H123456))
+        Assert.Equal(&H123456, ToOleColor6(Color.FromArgb(&H56, &H34, &H12)))
+        Assert.Equal(Color.FromArgb(255, 255, 0, 0), QBColor6(12))
+    End Sub
+
+    <Fact>
+    Public Sub ByteStringFunctions()
+        ' Each character counts as two bytes.
+        Assert.Equal(8, LenB6("ABCD"))
+        Assert.Equal("B", MidB6("ABCD", 3, 2))
+        Assert.Equal(66, AscB6("B"))
+        Assert.Equal("AB", LeftB6("ABCD", 4))
+    End Sub
+
+End Class
