@@ -1,0 +1,20 @@
+Imports System.IO
+
+Public Class StartTests
+
+    ''' <summary>
+    ''' Sub Main starts the library and runs again inside the hidden start-up form's loop; the
+    ''' form it shows loads, activates and unloads, and the program ends when no form is left.
+    ''' </summary>
+    <Fact>
+    Public Sub SubMainRunsInsideTheStartupLoopAndEndsWithTheLastForm()
+        Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(StartTests).Assembly.Location), "StartProgram.exe")
+        Dim info As New ProcessStartInfo("mono", """" & exe & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using proc As Process = Process.Start(info)
+            Dim output As String = proc.StandardOutput.ReadToEnd()
+            Assert.True(proc.WaitForExit(60000))
+            Assert.Equal({"Main", "Main", "Load", "Activate", "QueryUnload 1", "Unload", "End"}, output.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()).ToArray())
+        End Using
+    End Sub
+
+End Class
