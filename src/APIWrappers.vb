@@ -12,7 +12,7 @@ Namespace Internal
     Friend NotInheritable Class APIWrappers
 
         Private Shared ReadOnly Buffers As New List(Of BufferedGraphics)
-        Private Shared ReadOnly BufferHdcs As New Dictionary(Of IntPtr, BufferedGraphics)
+        Private Shared ReadOnly BufferHdcs As New Dictionary(Of IntPtr, KeyValuePair(Of BufferedGraphics, Size))
 
         Private Sub New()
         End Sub
@@ -20,12 +20,12 @@ Namespace Internal
         ''' <summary>
         ''' Remembers an AutoRedraw buffer, and the device handle its Graphics hands out.
         ''' </summary>
-        Friend Shared Sub RegisterBuffer(ByVal buffer As BufferedGraphics)
+        Friend Shared Sub RegisterBuffer(ByVal buffer As BufferedGraphics, ByVal size As Size)
             Buffers.RemoveAll(Function(b) b.Graphics Is Nothing)
             Buffers.Add(buffer)
             Dim hdc As IntPtr = buffer.Graphics.GetHdc()
             buffer.Graphics.ReleaseHdc(hdc)
-            BufferHdcs(hdc) = buffer
+            BufferHdcs(hdc) = New KeyValuePair(Of BufferedGraphics, Size)(buffer, size)
         End Sub
 
         ''' <summary>
@@ -41,13 +41,12 @@ Namespace Internal
         ''' Graphics; -1 for any other surface or a point outside it, as VB6's Point returns.
         ''' </summary>
         Friend Shared Function GetPixelColor(ByVal hdc As IntPtr, ByVal x As Integer, ByVal y As Integer) As Integer
-            Dim buffer As BufferedGraphics = Nothing
-            If Not BufferHdcs.TryGetValue(hdc, buffer) OrElse buffer.Graphics Is Nothing Then Return -1
-            Dim bounds As RectangleF = buffer.Graphics.VisibleClipBounds
-            If x < 0 OrElse y < 0 OrElse x >= bounds.Right OrElse y >= bounds.Bottom Then Return -1
-            Using bmp As New Bitmap(CInt(bounds.Right), CInt(bounds.Bottom))
+            Dim entry As KeyValuePair(Of BufferedGraphics, Size)
+            If Not BufferHdcs.TryGetValue(hdc, entry) Then Return -1
+            If x < 0 OrElse y < 0 OrElse x >= entry.Value.Width OrElse y >= entry.Value.Height Then Return -1
+            Using bmp As New Bitmap(entry.Value.Width, entry.Value.Height)
                 Using g As Graphics = Graphics.FromImage(bmp)
-                    buffer.Render(g)
+                    entry.Key.Render(g)
                 End Using
                 Return ColorTranslator.ToOle(bmp.GetPixel(x, y))
             End Using

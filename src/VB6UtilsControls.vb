@@ -388,22 +388,29 @@ Partial Public NotInheritable Class VB6Utils
     End Property
 
     ''' <summary>
-    ''' Reads the program's classes: each one's ProgId attribute, else its full name, maps to it.
+    ''' Reads the program's classes, each under its ProgId attribute and its full name, and the
+    ''' VB6 names (VB6Object attributes) of the library's and the program's classes.
     ''' </summary>
     Friend Shared Sub ParseClientAssembly()
         Dim asm As Assembly = If(VB6SpecialMethods.ClientAssembly, Assembly.GetEntryAssembly())
-        If asm Is Nothing Then Return
-        Dim types() As Type
-        Try
-            types = asm.GetTypes()
-        Catch ex As ReflectionTypeLoadException
-            types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
-        End Try
-        For Each t As Type In types
+        For Each t As Type In GetLoadableTypes(GetType(VB6Utils).Assembly).Concat(GetLoadableTypes(asm))
+            Dim vb6Attr As VB6ObjectAttribute = CType(Attribute.GetCustomAttribute(t, GetType(VB6ObjectAttribute), False), VB6ObjectAttribute)
+            If vb6Attr IsNot Nothing Then Functions.VB6ObjectAttributes(t) = vb6Attr
+        Next
+        For Each t As Type In GetLoadableTypes(asm)
             Dim progId As System.Runtime.InteropServices.ProgIdAttribute = CType(Attribute.GetCustomAttribute(t, GetType(System.Runtime.InteropServices.ProgIdAttribute)), System.Runtime.InteropServices.ProgIdAttribute)
             If progId IsNot Nothing Then m_TypesWithProgID(progId.Value) = t
             If t.FullName IsNot Nothing AndAlso Not m_TypesWithProgID.ContainsKey(t.FullName) Then m_TypesWithProgID(t.FullName) = t
         Next
     End Sub
+
+    Private Shared Function GetLoadableTypes(ByVal asm As Assembly) As Type()
+        If asm Is Nothing Then Return New Type() {}
+        Try
+            Return asm.GetTypes()
+        Catch ex As ReflectionTypeLoadException
+            Return ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
+        End Try
+    End Function
 
 End Class

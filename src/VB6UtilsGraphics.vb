@@ -4,11 +4,12 @@ Imports System.Drawing.Drawing2D
 Partial Public NotInheritable Class VB6Utils
 
     ''' <summary>
-    ''' A pen for a VB6 DrawStyle: vbInvisible, and DrawMode vbNop, draw nothing, and vbInsideSolid
+    ''' A pen of a Color or an OLE colour, for a VB6 DrawStyle: vbInvisible, and DrawMode vbNop, draw nothing, and vbInsideSolid
     ''' keeps the line inside a shape. GDI+ has no raster operations, so the other draw modes draw
     ''' in the pen's color.
     ''' </summary>
-    Public Shared Function CreatePen(ByVal color As Color, ByVal width As Integer, ByVal drawStyle As VBRUN.DrawStyleConstants, ByVal drawMode As VBRUN.DrawModeConstants, ByVal fillColor As Color, ByVal fillStyle As VBRUN.FillStyleConstants, ByVal lineCap As LineCap) As Pen
+    Public Shared Function CreatePen(ByVal penColor As Object, ByVal width As Integer, ByVal drawStyle As VBRUN.DrawStyleConstants, ByVal drawMode As VBRUN.DrawModeConstants, ByVal fillColor As Color, ByVal fillStyle As VBRUN.FillStyleConstants, ByVal lineCap As LineCap) As Pen
+        Dim color As Color = FromOleColor6(penColor)
         If drawStyle = VBRUN.DrawStyleConstants.vbInvisible OrElse drawMode = VBRUN.DrawModeConstants.vbNop Then color = Color.Transparent
         Dim pn As New Pen(color, Math.Max(width, 1))
         pn.StartCap = lineCap
@@ -27,9 +28,10 @@ Partial Public NotInheritable Class VB6Utils
     End Function
 
     ''' <summary>
-    ''' A brush for a VB6 FillStyle: solid, or hatched on a transparent background.
+    ''' A brush of a Color or an OLE colour, for a VB6 FillStyle: solid, or hatched on a transparent background.
     ''' </summary>
-    Public Shared Function CreateBrush(ByVal color As Color, ByVal fillStyle As VBRUN.FillStyleConstants) As Brush
+    Public Shared Function CreateBrush(ByVal brushColor As Object, ByVal fillStyle As VBRUN.FillStyleConstants) As Brush
+        Dim color As Color = FromOleColor6(brushColor)
         If fillStyle = VBRUN.FillStyleConstants.vbFSSolid Then Return New SolidBrush(color)
         If fillStyle = VBRUN.FillStyleConstants.vbFSTransparent Then Return New SolidBrush(Color.Transparent)
         Return New HatchBrush(VB6FillStyleToNetHatchBrush(fillStyle), color, Color.Transparent)
@@ -67,7 +69,7 @@ Partial Public NotInheritable Class VB6Utils
         rect = New Rectangle(0, 0, Math.Max(ctrl.Width, 1), Math.Max(ctrl.Height, 1))
         Dim buffer As BufferedGraphics = context.Allocate(ctrl.CreateGraphics(), rect)
         buffer.Graphics.Clear(ctrl.BackColor)
-        Internal.APIWrappers.RegisterBuffer(buffer)
+        Internal.APIWrappers.RegisterBuffer(buffer, rect.Size)
         Return buffer
     End Function
 
