@@ -65,6 +65,9 @@ Public Class FormTests
             frm.Cls()
             Assert.Equal(ToOleColor6(Color.FromArgb(frm.BackColor.ToArgb())), frm.Point(25, 25))
             frm.Print("Hi")
+            Assert.Equal(frm.TextWidth("Hi"), frm.CurrentX, 1)
+            frm.PrintLine("Hi")
+            Assert.Equal(0.0F, frm.CurrentX)
             Assert.True(frm.CurrentY > 0)
             Assert.True(frm.TextWidth("Hello") > frm.TextWidth("Hi"))
         End Using
