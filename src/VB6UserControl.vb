@@ -11,7 +11,7 @@ Imports VBRUN
          TranslateProperties:="Controls=Controls6,Size=Size6", IgnoreMembers:="Alignable|CanGetFocus|ControlContainer|DataBindingBehavior|DataSourceBehavior|DefaultCancel|EditAtDesignTime|ForwardFocus|Negotiate|PropertyPages|ToolboxBitmap|Windowless")>
 <DefaultEvent("Click")>
 Partial Public Class VB6UserControl
-    Implements IVB6Control, IVB6ControlContainer, IVB6ComponentContainer, ISupportInitialize
+    Implements IVB6Control, IVB6ControlContainer, IVB6ComponentContainer, ISupportInitialize, IVB6CopyProperties
 
 #Region "Private fields"
     ReadOnly m_BoundControls As New List(Of IVB6BoundControl)
@@ -137,6 +137,17 @@ Partial Public Class VB6UserControl
     ''' <summary>Handles the WriteProperties event.</summary>
     Protected Overridable Sub UserControl_WriteProperties(ByRef PropBag As VB6PropertyBag)
     End Sub
+    ''' <summary>
+    ''' A new element of a control array takes the properties of the element it is loaded from:
+    ''' that one's WriteProperties fills a property bag, and this one's ReadProperties reads it.
+    ''' </summary>
+    Private Sub CopyFrom(ByVal control As Object) Implements IVB6CopyProperties.CopyFrom
+        Dim source As VB6UserControl = CType(control, VB6UserControl)
+        Dim propBag As New VB6PropertyBag()
+        source.UserControl_WriteProperties(propBag)
+        UserControl_ReadProperties(propBag)
+    End Sub
+
     ''' <summary>Handles the InitProperties event.</summary>
     Protected Overridable Sub UserControl_InitProperties()
     End Sub
