@@ -1,6 +1,9 @@
 Imports System.IO
 Imports System.Runtime.InteropServices
 
+' WinForms and the library's shared state want one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A class of the program that CreateObject6 finds by its ProgID.
 ''' </summary>
