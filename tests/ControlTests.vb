@@ -1,0 +1,125 @@
+Imports System.IO
+
+Public Class ControlTests
+
+    Private Shared Function NewForm() As VB6Form
+        Dim frm As New VB6Form()
+        CType(frm, Form).Show()
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub TextBoxSelectionChangeAndKeyPress()
+        Using frm As VB6Form = NewForm()
+            Dim txt As New VB6TextBox()
+            frm.Controls.Add(txt)
+            Dim changes As Integer = 0
+            AddHandler txt.Change, Sub() changes += 1
+            AddHandler txt.KeyPress, Sub(ByRef keyAscii As Short) keyAscii = CShort(Asc(UCase(ChrW(keyAscii))))
+            txt.Text = "hello world"
+            Assert.Equal(1, changes)
+            txt.SelStart = 6
+            txt.SelLength = 5
+            Assert.Equal("world", txt.SelText)
+            txt.SelText = "there"
+            Assert.Equal("hello there", txt.Text)
+            Dim e As New KeyPressEventArgs("q"c)
+            VB6Utils.DispatchKeyPressEvent(txt, e)
+            Assert.Equal("Q"c, e.KeyChar)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LabelCheckBoxAndOptionButtons()
+        Using frm As VB6Form = NewForm()
+            Dim lbl As New VB6Label()
+            Dim chk As New VB6CheckBox()
+            Dim frame As New VB6Frame()
+            Dim opt1 As New VB6OptionButton()
+            Dim opt2 As New VB6OptionButton()
+            frm.Controls.AddRange(New Control() {lbl, chk, frame})
+            frame.Controls.AddRange(New Control() {opt1, opt2})
+            lbl.Caption = "Name:"
+            Assert.Equal("Name:", lbl.Text)
+            Dim clicks As Integer = 0
+            AddHandler chk.Click, Sub() clicks += 1
+            chk.Value = VBRUN.CheckBoxConstants.vbChecked
+            Assert.Equal(1, clicks)
+            Assert.Equal(CheckState.Checked, chk.CheckState)
+            opt1.Value = True
+            opt2.Value = True
+            Assert.False(opt1.Value)
+            Assert.True(opt2.Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListBoxItemsAndErrors()
+        Using frm As VB6Form = NewForm()
+            Dim lst As New VB6ListBox()
+            frm.Controls.Add(lst)
+            lst.AddItem("b")
+            lst.AddItem("a", 0)
+            lst.ItemData(1) = 42
+            Assert.Equal(2, lst.ListCount)
+            Assert.Equal("a", lst.List(0))
+            Assert.Equal(42, lst.ItemData(1))
+            lst.ListIndex = 1
+            Assert.Equal("b", lst.Text)
+            Assert.NotEqual(0, LanguageTests.ErrorNumber(Sub() lst.ListIndex = 5))
+            lst.RemoveItem(0)
+            Assert.Equal(1, lst.ListCount)
+            Assert.Equal(42, lst.ItemData(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScrollBarValueAndChange()
+        Using frm As VB6Form = NewForm()
+            Dim bar As New VB6HScrollBar()
+            frm.Controls.Add(bar)
+            bar.Min = 10
+            bar.Max = 20
+            Dim changes As Integer = 0
+            AddHandler bar.Change, Sub() changes += 1
+            bar.Value = 15
+            Assert.Equal(15S, bar.Value)
+            Assert.Equal(1, changes)
+            Assert.NotEqual(0, LanguageTests.ErrorNumber(Sub() bar.Value = 25))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PictureBoxDrawsIntoItsImage()
+        Using frm As VB6Form = NewForm()
+            Dim pic As New VB6PictureBox()
+            frm.Controls.Add(pic)
+            pic.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+            pic.AutoRedraw = True
+            pic.Line(VBRUN.GraphicsOptions.BoxFilled, 2, 2, 12, 12, ToOleColor6(Color.Green))
+            Assert.Equal(ToOleColor6(Color.Green), pic.Point(5, 5))
+            Assert.Equal(-1, pic.Point(5000, 5))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FileControlsListAFolder()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "vb6lib_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "inner"))
+        File.WriteAllText(Path.Combine(folder, "one.txt"), "")
+        File.WriteAllText(Path.Combine(folder, "two.dat"), "")
+        Using frm As VB6Form = NewForm()
+            Dim fileList As New VB6FileListBox()
+            frm.Controls.Add(fileList)
+            Dim pathChanges As Integer = 0
+            AddHandler fileList.PathChange, Sub() pathChanges += 1
+            fileList.Path = folder
+            Assert.Equal(1, pathChanges)
+            Assert.Equal(2, fileList.ListCount)
+            fileList.Pattern = "*.txt"
+            Assert.Equal(1, fileList.ListCount)
+            Assert.Equal("one.txt", fileList.List(0))
+        End Using
+    End Sub
+
+End Class
