@@ -366,7 +366,7 @@ Public Class VB6Adodc
         End If
         ' This releases the COM object right away instead of waiting for garbage collection,
         ' so the connection is not held open.
-        Marshal.ReleaseComObject(Recordset)
+        If Marshal.IsComObject(Recordset) Then Marshal.ReleaseComObject(Recordset)
         ' The field is cleared directly, so the next read of Recordset tries to create a new
         ' one.
         m_Recordset = Nothing
@@ -375,7 +375,7 @@ Public Class VB6Adodc
             If (CType(conn.State, VBADODB.ObjectStateEnum) And VBADODB.ObjectStateEnum.adStateOpen) <> 0 Then
                 conn.Close()
             End If
-            Marshal.ReleaseComObject(conn)
+            If Marshal.IsComObject(conn) Then Marshal.ReleaseComObject(conn)
         End If
 
         ' Only raised when a recordset existed to close.
