@@ -78,4 +78,51 @@ Public Class DataTests
 
     Private Const VBADODBEditAdd As Integer = 2
 
+    Private Shared Sub Click(ByVal dataControl As Control, ByVal buttonName As String)
+        CType(dataControl.Controls(buttonName), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub DaoDataControlMovesAndSavesEdits()
+        Dim file As String = NewDatabase()
+        Using frm As VB6Form = NewForm()
+            Dim data As New VB6Data()
+            Dim txtName As New VB6TextBox() With {.DataField = "name"}
+            frm.Controls.AddRange(New Control() {data, txtName})
+            data.DatabaseName = file
+            data.RecordSource = "SELECT * FROM people ORDER BY id"
+            txtName.DataSource = data
+            data.Refresh()
+            Assert.Equal("Ann", txtName.Text)
+            txtName.Text = "Annie"
+            Click(data, "btnMoveNext")
+            Assert.Equal("Bob", txtName.Text)
+            Assert.Equal("Annie", Query(file, "SELECT name FROM people WHERE id = 1"))
+            Click(data, "btnMoveNext")
+            Assert.Equal("Bob", txtName.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoteDataControlMovesAndSavesEdits()
+        Dim file As String = NewDatabase()
+        Using frm As VB6Form = NewForm()
+            Dim rdc As New VB6RemoteData()
+            Dim txtAge As New VB6TextBox() With {.DataField = "age"}
+            frm.Controls.AddRange(New Control() {rdc, txtAge})
+            rdc.Connect = "Data Source=" & file
+            rdc.SQL = "SELECT * FROM people ORDER BY id"
+            rdc.LockType = MSRDC.LockTypeConstants.rdConcurRowVer
+            txtAge.DataSource = rdc
+            rdc.Refresh()
+            Assert.Equal("30", txtAge.Text)
+            Click(rdc, "btnMoveLast")
+            Assert.Equal("40", txtAge.Text)
+            txtAge.Text = "41"
+            Click(rdc, "btnMoveFirst")
+            Assert.Equal("30", txtAge.Text)
+            Assert.Equal(41L, Query(file, "SELECT age FROM people WHERE id = 2"))
+        End Using
+    End Sub
+
 End Class
