@@ -370,7 +370,14 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 	''' ----------------------------------------------------------------------------
 	''' <include file='doc/DataCombo.xml' path='doc/member[@name="Refill"]/*' />
 	''' ----------------------------------------------------------------------------
+	Private Refilling As Boolean
+
 	Public Sub Refill()
+		' Mono's Items.Clear refreshes the control, and Refresh refills it: the nested call
+		' returns at once.
+		If Refilling Then Return
+		Refilling = True
+		Try
 		' exit if there isn't a real RowSource
 		Dim rs As ADODB.Recordset = VB6Utils.GetAdoRecordset(RealRowSource)
 		' With no recordset or no ListField the method returns before Items.Clear, so the
@@ -408,6 +415,9 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 		End If
 		' try to restore the current value
 		If RealDataSource IsNot Nothing Then RealDataSource.UpdateBoundControl(Me)
+		Finally
+			Refilling = False
+		End Try
 	End Sub
 
 	' force a new fill when the control must be redrawn

@@ -297,7 +297,14 @@ Public Class VB6DataList : Inherits ListBox : Implements IVB6Control : Implement
     End Property
 
     ' refill the lists with the new data values
+    Private Refilling As Boolean
+
     Public Sub Refill()
+        ' Mono's Items.Clear refreshes the control, and Refresh refills it: the nested call
+        ' returns at once.
+        If Refilling Then Return
+        Refilling = True
+        Try
         ' Both early returns happen before Items.Clear, so a missing recordset or an empty
         ' ListField leaves the current items and selection as they are.
         Dim rs As ADODB.Recordset = VB6Utils.GetAdoRecordset(RealRowSource)
@@ -330,6 +337,9 @@ Public Class VB6DataList : Inherits ListBox : Implements IVB6Control : Implement
 
         ' notify the DataSource that we have done
         If RealDataSource IsNot Nothing Then RealDataSource.UpdateBoundControl(Me)
+        Finally
+            Refilling = False
+        End Try
     End Sub
 
     ''' <summary>

@@ -125,4 +125,91 @@ Public Class DataTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DataComboFillsFromRowSourceAndGivesBoundText()
+        Dim file As String = NewDatabase()
+        Using frm As VB6Form = NewForm()
+            Dim adodc As New VB6Adodc()
+            Dim combo As New VB6DataCombo()
+            frm.Controls.AddRange(New Control() {adodc, combo})
+            adodc.ConnectionString = "Data Source=" & file
+            adodc.RecordSource = "SELECT id, name FROM people ORDER BY name"
+            combo.ListField = "name"
+            combo.BoundColumn = "id"
+            combo.RowSource = adodc
+            adodc.Refresh()
+            Assert.Equal(2, combo.Items.Count)
+            combo.SelectedIndex = 1
+            Assert.Equal("Bob", combo.Text)
+            Assert.Equal("2", combo.BoundText)
+        End Using
+    End Sub
+
+    Public Class Person
+        Public Property Name As String
+    End Class
+
+    <Fact>
+    Public Sub BindingCollectionBindsAnObjectToARecordset()
+        Dim file As String = NewDatabase()
+        Dim rs As New ADODB.Recordset()
+        rs.Open("SELECT * FROM people ORDER BY id", "Data Source=" & file, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
+        Dim person As New Person()
+        Dim bindings As New VB6BindingCollection()
+        bindings.DataSource = rs
+        bindings.Add(person, "Name", "name")
+        bindings.UpdateControls()
+        Assert.Equal("Ann", person.Name)
+        rs.MoveNext()
+        Assert.Equal("Bob", person.Name)
+        person.Name = "Robert"
+        rs.MoveFirst()
+        Assert.Equal("Ann", person.Name)
+        Assert.Equal("Robert", Query(file, "SELECT name FROM people WHERE id = 2"))
+        Assert.Equal(3265, LanguageTests.ErrorNumber(Sub() rs.Fields("nope").Value = 1))
+    End Sub
+
+    <Fact>
+    Public Sub DataFormatTurnsTheFieldIntoTheShownText()
+        Dim file As String = NewDatabase()
+        Using frm As VB6Form = NewForm()
+            Dim adodc As New VB6Adodc()
+            Dim txtAge As New VB6TextBox() With {.DataField = "age"}
+            txtAge.DataFormat.Type = VB6StdDataFormat.FormatType.fmtCustom
+            txtAge.DataFormat.Format = "0.00"
+            frm.Controls.AddRange(New Control() {adodc, txtAge})
+            adodc.ConnectionString = "Data Source=" & file
+            adodc.RecordSource = "people"
+            txtAge.DataSource = adodc
+            adodc.Refresh()
+            Assert.Equal(Format(30, "0.00"), txtAge.Text)
+        End Using
+    End Sub
+
+    Public Class PeopleEnvironment
+        Inherits VB6DataEnvironment
+
+        Public Sub New(ByVal file As String)
+            CreateConnection("Conn1", "Data Source=" & file)
+            Dim cmd As ADODB.Command = CreateCommand("OlderThan", "SELECT name FROM people WHERE age > ? ORDER BY age", ADODB.CommandTypeEnum.adCmdText)
+            CreateParameter(cmd, "minAge")
+            CreateRecordset("rsOlderThan", cmd)
+        End Sub
+
+        Public Sub OlderThan(ByVal minAge As Integer)
+            Commands("OlderThan").Parameters("minAge").Value = minAge
+            ExecuteCommand(Commands("OlderThan"), Connections("Conn1"), Recordsets("rsOlderThan"))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub DataEnvironmentRunsACommandWithAParameter()
+        Dim env As New PeopleEnvironment(NewDatabase())
+        env.OlderThan(35)
+        Dim rs As ADODB.Recordset = env.Recordsets("rsOlderThan")
+        Assert.Equal("Bob", rs.Fields("name").Value)
+        env.OlderThan(20)
+        Assert.Equal(2, rs.RecordCount)
+    End Sub
+
 End Class
