@@ -21,7 +21,7 @@ Namespace Internal
         ''' Remembers an AutoRedraw buffer, and the device handle its Graphics hands out.
         ''' </summary>
         Friend Shared Sub RegisterBuffer(ByVal buffer As BufferedGraphics, ByVal size As Size)
-            Buffers.RemoveAll(Function(b) b.Graphics Is Nothing)
+            Buffers.RemoveAll(Function(b) GraphicsOf(b) Is Nothing)
             Buffers.Add(buffer)
             Dim hdc As IntPtr = buffer.Graphics.GetHdc()
             buffer.Graphics.ReleaseHdc(hdc)
@@ -29,10 +29,21 @@ Namespace Internal
         End Sub
 
         ''' <summary>
+        ''' A buffer's Graphics; Nothing once the buffer is disposed, which Mono reports by throwing.
+        ''' </summary>
+        Private Shared Function GraphicsOf(ByVal buffer As BufferedGraphics) As Graphics
+            Try
+                Return buffer.Graphics
+            Catch ex As ArgumentException
+                Return Nothing
+            End Try
+        End Function
+
+        ''' <summary>
         ''' Copies what an AutoRedraw buffer holds onto another surface.
         ''' </summary>
         Friend Shared Sub CopyGraphics(ByVal source As Graphics, ByVal destination As Graphics, ByVal rect As Rectangle)
-            Dim buffer As BufferedGraphics = Buffers.Find(Function(b) b.Graphics Is source)
+            Dim buffer As BufferedGraphics = Buffers.Find(Function(b) GraphicsOf(b) Is source)
             If buffer IsNot Nothing Then buffer.Render(destination)
         End Sub
 
