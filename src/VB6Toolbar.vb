@@ -415,11 +415,8 @@ Partial Public Class VB6Toolbar
 
     Private Sub Button_Click(sender As Object, e As EventArgs)
         Dim vb6Button As VB6Button = Buttons.FindVB6Item(DirectCast(sender, ToolStripItem))
-        If vb6Button.Style = ButtonStyleConstants.tbrCheck Then
-            ' CheckOnClick already toggles the item's Checked state. This keeps Value in step:
-            ' Pressed becomes Unpressed and anything else becomes Pressed.
-            vb6Button.Value = Functions.IIF(Of ValueConstants)(vb6Button.Value = ValueConstants.tbrPressed, ValueConstants.tbrUnpressed, ValueConstants.tbrPressed)
-        ElseIf vb6Button.Style = ButtonStyleConstants.tbrButtonGroup Then
+        ' CheckOnClick has already toggled a check button, so only a group button is set here.
+        If vb6Button.Style = ButtonStyleConstants.tbrButtonGroup Then
             ' A group button is always set to Pressed, so clicking it a second time does not
             ' release it.
             vb6Button.Value = ValueConstants.tbrPressed
