@@ -130,4 +130,82 @@ Public Class CommonControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SSTabMovesTheControlsOfInactiveTabsOutOfSight()
+        Using frm As VB6Form = NewForm()
+            Dim ss As New VB6SSTab()
+            frm.Controls.Add(ss)
+            ss.Tabs = 2
+            Dim onFirst As New Button() With {.Left = 10}
+            Dim onSecond As New Button() With {.Left = 10}
+            ss.TabPages(0).Controls.Add(onFirst)
+            ss.TabPages(1).Controls.Add(onSecond)
+            ss.EndInit()
+            Assert.Equal(10, onFirst.Left)
+            Assert.True(onSecond.Left < -1000)
+            Dim previous As New List(Of Short)
+            AddHandler ss.Click, Sub(ByRef previousTab As Short) previous.Add(previousTab)
+            ss.Tab = 1
+            Assert.Equal(10, onSecond.Left)
+            Assert.True(onFirst.Left < -1000)
+            Assert.Equal({0S}, previous.ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SliderAndProgressBarKeepTheirRange()
+        Using frm As VB6Form = NewForm()
+            Dim slider As New VB6Slider()
+            Dim progress As New VB6ProgressBar()
+            frm.Controls.AddRange(New Control() {slider, progress})
+            slider.Min = 0
+            slider.Max = 10
+            slider.Value = 7
+            Assert.Equal(7, slider.Value)
+            slider.Max = 5
+            Assert.Equal(5, slider.Value)
+            progress.Max = 200
+            progress.Value = 50
+            Assert.Equal(50.0F, progress.Value)
+            Assert.NotEqual(0, LanguageTests.ErrorNumber(Sub() progress.Value = 500))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PictureClipCutsCells()
+        Dim clip As New VB6PictureClip()
+        Dim picture As New Bitmap(40, 20)
+        Using g As Graphics = Graphics.FromImage(picture)
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Red, 30, 10, 10, 10)
+        End Using
+        clip.Picture = picture
+        clip.Cols = 4
+        clip.Rows = 2
+        Dim cell As Bitmap = CType(clip.GraphicCell(7), Bitmap)
+        Assert.Equal(New Size(10, 10), cell.Size)
+        Assert.Equal(Color.Red.ToArgb(), cell.GetPixel(5, 5).ToArgb())
+        Assert.Equal(Color.White.ToArgb(), CType(clip.GraphicCell(0), Bitmap).GetPixel(5, 5).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub DatePickerAndImageCombo()
+        Using frm As VB6Form = NewForm()
+            Dim picker As New VB6DTPicker()
+            Dim combo As New VB6ImageCombo()
+            frm.Controls.AddRange(New Control() {picker, combo})
+            Dim changes As Integer = 0
+            AddHandler picker.Change, Sub() changes += 1
+            picker.Value = #3/15/2024#
+            Assert.Equal(#3/15/2024#, CDate(picker.Value))
+            Assert.True(changes > 0)
+
+            combo.ComboItems.Add(, "a", "Apple")
+            combo.ComboItems.Add(, "b", "Berry")
+            combo.SelectedItem = combo.ComboItems("b")
+            Assert.Equal("Berry", combo.Text)
+            Assert.Equal(2S, combo.SelectedItem.Index)
+        End Using
+    End Sub
+
 End Class
