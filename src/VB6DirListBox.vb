@@ -29,6 +29,8 @@ Partial Public Class VB6DirListBox
         ' Set on MyBase because the shadowed properties below ignore assignments.
         ' InitializeComponent must run first so ImageList1 exists.
         MyBase.ImageList = ImageList1
+        ' Node paths join with the system's separator, so a root such as "/" gives usable paths.
+        MyBase.PathSeparator = IO.Path.DirectorySeparatorChar
         MyBase.ShowLines = False
         MyBase.ShowPlusMinus = False
         MyBase.ShowRootLines = False

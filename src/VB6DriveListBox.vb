@@ -89,8 +89,11 @@ Public Class VB6DriveListBox
     ' read, so the designer never enumerates drives and DriveItemList stays Nothing.
     MyBase.Refresh()
 
-    ' When running in design mode do nothing
-    If Me.DesignMode Then Exit Sub
+    ' When running in design mode do nothing. Mono's Items.Clear refreshes the control again:
+    ' that nested call returns at once.
+    If Me.DesignMode OrElse Refreshing Then Exit Sub
+    Refreshing = True
+    Try
 
     Me.BuildDriveList()
 
@@ -100,8 +103,13 @@ Public Class VB6DriveListBox
     For Each item As DriveItem In Me.DriveItemList
       MyBase.Items.Add(item)
     Next
+    Finally
+      Refreshing = False
+    End Try
 
   End Sub
+
+  Private Refreshing As Boolean
 
   ''' <summary>
   ''' Builds a new list from scratch on every call, so drives that have been removed disappear and
@@ -120,8 +128,9 @@ Public Class VB6DriveListBox
       ' The item is added first and filled in afterwards. The list holds a reference to it, so
       ' the later assignments still show up in the list.
       Me.DriveItemList.Add(item)
-      ' For VB6, the item's name (such as "c:") is the first two letters
-      item.Name = drv.Name.ToLower.Substring(0, 2)
+      ' For VB6, the item's name (such as "c:") is the drive's name without its trailing
+      ' backslash; where there are no drive letters it is the mount point, such as "/".
+      item.Name = drv.Name.ToLower.TrimEnd("\"c)
       ' The item is displayed to the user in uppercase, such as "C:"
       item.Label = item.Name.ToUpper
 

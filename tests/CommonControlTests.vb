@@ -208,4 +208,26 @@ Public Class CommonControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UpDownWritesItsValueToTheBuddy()
+        Using frm As VB6Form = NewForm()
+            Dim txt As New VB6TextBox() With {.Name = "Text1"}
+            Dim upDown As New VB6UpDown()
+            CType(upDown, ComponentModel.ISupportInitialize).BeginInit()
+            frm.Controls.AddRange(New Control() {txt, upDown})
+            upDown.BuddyControl = "Text1"
+            upDown.SyncBuddy = True
+            upDown.Max = 10
+            CType(upDown, ComponentModel.ISupportInitialize).EndInit()
+            Dim changes As Integer = 0
+            AddHandler upDown.Change, Sub() changes += 1
+            upDown.Value = 5
+            Assert.Equal("5", txt.Text)
+            Assert.Equal(1, changes)
+            txt.Text = "7"
+            Assert.Equal(7, upDown.Value)
+            Assert.Equal(380, LanguageTests.ErrorNumber(Sub() upDown.Value = 11))
+        End Using
+    End Sub
+
 End Class

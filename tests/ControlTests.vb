@@ -109,8 +109,15 @@ Public Class ControlTests
         File.WriteAllText(Path.Combine(folder, "one.txt"), "")
         File.WriteAllText(Path.Combine(folder, "two.dat"), "")
         Using frm As VB6Form = NewForm()
+            Dim driveList As New VB6DriveListBox()
+            Dim dirList As New VB6DirListBox()
             Dim fileList As New VB6FileListBox()
-            frm.Controls.Add(fileList)
+            frm.Controls.AddRange(New Control() {driveList, dirList, fileList})
+            Assert.True(driveList.ListCount > 0)
+            dirList.Path = folder
+            Assert.Equal(1, dirList.ListCount)
+            Assert.True(dirList.List(0).EndsWith("inner"))
+            Assert.True(Directory.Exists(dirList.List(0)))
             Dim pathChanges As Integer = 0
             AddHandler fileList.PathChange, Sub() pathChanges += 1
             fileList.Path = folder
