@@ -129,4 +129,71 @@ Public Class ControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub WindowlessControlsBehaveLikeTheirVB6Kin()
+        Using frm As VB6Form = NewForm()
+            Dim wlText As New VB6WLText()
+            Dim wlCombo As New VB6WLCombo()
+            Dim wlList As New VB6WLCheckedList()
+            Dim wlCommand As New VB6WLCommand()
+            Dim wlFrame As New VB6WLFrame()
+            Dim opt1 As New VB6WLOption()
+            Dim opt2 As New VB6WLOption()
+            Dim wlScroll As New VB6WLHScroll()
+            frm.Controls.AddRange(New Control() {wlText, wlCombo, wlList, wlCommand, wlFrame, wlScroll})
+            wlFrame.Controls.AddRange(New Control() {opt1, opt2})
+
+            Dim changes As Integer = 0
+            AddHandler wlText.Change, Sub() changes += 1
+            wlText.Text = "abc"
+            Assert.Equal(1, changes)
+
+            wlCombo.AddItem("one")
+            wlCombo.AddItem("two")
+            wlCombo.ListIndex = 1
+            Assert.Equal("two", wlCombo.Text)
+
+            wlList.AddItem("x")
+            wlList.AddItem("y")
+            Dim checkedItems As New List(Of Short)
+            AddHandler wlList.ItemCheck, Sub(ByRef item As Short) checkedItems.Add(item)
+            wlList.SetItemChecked(1, True)
+            Assert.Equal({1S}, checkedItems.ToArray())
+
+            Dim clicks As Integer = 0
+            AddHandler wlCommand.Click, Sub() clicks += 1
+            wlCommand.Value = True
+            Assert.Equal(1, clicks)
+
+            opt2.Value = True
+            Assert.True(opt2.Value)
+
+            wlScroll.Min = 0
+            wlScroll.Max = 20
+            wlScroll.Value = 12
+            Assert.Equal(12S, CShort(wlScroll.Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShapeAndLineArePaintedByTheirForm()
+        Using frm As VB6Form = NewForm()
+            frm.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+            frm.AutoRedraw = True
+            Dim shape As New VB6Shape()
+            shape.BeginInit()
+            shape.ParentForm = frm
+            shape.Shape = VBRUN.ShapeConstants.vbShapeRectangle
+            shape.FillStyle = VBRUN.FillStyleConstants.vbFSSolid
+            shape.FillColor = Color.Red
+            shape.Left = 10
+            shape.Top = 10
+            shape.Width = 20
+            shape.Height = 20
+            shape.EndInit()
+            shape.Refresh()
+            Assert.Equal(ToOleColor6(Color.Red), frm.Point(20, 20))
+        End Using
+    End Sub
+
 End Class
