@@ -1,6 +1,6 @@
 ' Stand-in for DAO, whose database engine can't be had here: a Database is a SQLite file, and a
-' Recordset hands on to the ADODB stand-in's Recordset. Changes need Edit or AddNew first and
-' reach the file on Update; a move without Update drops them, as in DAO.
+' Recordset hands on to the ADODB stand-in's Recordset (see EditingCursor.vb). Changes need Edit
+' or AddNew first and reach the file on Update; a move without Update drops them, as in DAO.
 Namespace DAO
 
     Public Enum EditModeEnum
@@ -86,11 +86,10 @@ Namespace DAO
 
         Public Property Value As Object
             Get
-                Return m_Recordset.Inner.Fields(m_Name).Value
+                Return m_Recordset.FieldValue(m_Name)
             End Get
             Set(ByVal value As Object)
-                If m_Recordset.EditMode = EditModeEnum.dbEditNone Then Err.Raise(3020, "DAO.Field", "Update or CancelUpdate without AddNew or Edit.")
-                m_Recordset.Inner.Fields(m_Name).Value = value
+                m_Recordset.FieldValue(m_Name) = value
             End Set
         End Property
     End Class
@@ -107,46 +106,25 @@ Namespace DAO
         ''' </summary>
         Default Public ReadOnly Property Item(ByVal name As String) As Field
             Get
-                Dim adoField As ADODB.Field = Nothing
-                Try
-                    adoField = m_Recordset.Inner.Fields(name)
-                Catch ex As Exception
-                    Err.Raise(3265, "DAO.Fields", "Item not found in this collection.")
-                End Try
-                Return New Field(m_Recordset, adoField.Name)
+                Return New Field(m_Recordset, m_Recordset.FieldName(name))
             End Get
         End Property
     End Class
 
+    ''' <summary>
+    ''' Changes need Edit or AddNew (error 3027 on a read-only recordset) and Update (error 3020
+    ''' without them).
+    ''' </summary>
     Public Class Recordset
-        Private ReadOnly m_Inner As ADODB.Recordset
-        Private m_EditMode As EditModeEnum = EditModeEnum.dbEditNone
+        Inherits ADODB.EditingCursor
 
         Friend Sub New(ByVal inner As ADODB.Recordset)
-            m_Inner = inner
+            MyBase.New(inner, "DAO.Recordset", 3027, 3020, 3265)
         End Sub
-
-        Friend ReadOnly Property Inner As ADODB.Recordset
-            Get
-                Return m_Inner
-            End Get
-        End Property
-
-        Public ReadOnly Property BOF As Boolean
-            Get
-                Return m_Inner.BOF
-            End Get
-        End Property
-
-        Public ReadOnly Property EOF As Boolean
-            Get
-                Return m_Inner.EOF
-            End Get
-        End Property
 
         Public ReadOnly Property EditMode As EditModeEnum
             Get
-                Return m_EditMode
+                Return CType(EditState, EditModeEnum)
             End Get
         End Property
 
@@ -155,59 +133,6 @@ Namespace DAO
                 Return New Fields(Me)
             End Get
         End Property
-
-        Private Sub CancelEdit()
-            If m_EditMode <> EditModeEnum.dbEditNone Then m_Inner.CancelUpdate()
-            m_EditMode = EditModeEnum.dbEditNone
-        End Sub
-
-        Public Sub MoveFirst()
-            CancelEdit()
-            m_Inner.MoveFirst()
-        End Sub
-
-        Public Sub MoveLast()
-            CancelEdit()
-            m_Inner.MoveLast()
-        End Sub
-
-        Public Sub MoveNext()
-            CancelEdit()
-            m_Inner.MoveNext()
-        End Sub
-
-        Public Sub MovePrevious()
-            CancelEdit()
-            m_Inner.MovePrevious()
-        End Sub
-
-        ''' <summary>
-        ''' Starts changing the current row; Update saves the change.
-        ''' </summary>
-        Public Sub Edit()
-            If m_Inner.LockType = ADODB.LockTypeEnum.adLockReadOnly Then Err.Raise(3027, "DAO.Recordset", "Cannot update. Database or object is read-only.")
-            m_EditMode = EditModeEnum.dbEditInProgress
-        End Sub
-
-        ''' <summary>
-        ''' Starts a new row; Update adds it.
-        ''' </summary>
-        Public Sub AddNew()
-            If m_Inner.LockType = ADODB.LockTypeEnum.adLockReadOnly Then Err.Raise(3027, "DAO.Recordset", "Cannot update. Database or object is read-only.")
-            m_Inner.AddNew()
-            m_EditMode = EditModeEnum.dbEditAdd
-        End Sub
-
-        Public Sub Update()
-            If m_EditMode = EditModeEnum.dbEditNone Then Err.Raise(3020, "DAO.Recordset", "Update or CancelUpdate without AddNew or Edit.")
-            m_Inner.Update()
-            m_EditMode = EditModeEnum.dbEditNone
-        End Sub
-
-        Public Sub Close()
-            CancelEdit()
-            m_Inner.Close()
-        End Sub
     End Class
 
 End Namespace

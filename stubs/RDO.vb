@@ -1,7 +1,7 @@
 ' Stand-in for RDO, which works over ODBC that isn't here: a connection opens the SQLite file
 ' that its Connect string (Data Source, Database or DBQ) or its data source name gives, and a
 ' resultset hands on to the ADODB stand-in's Recordset. Changes need Edit or AddNew first and
-' reach the file on Update.
+' reach the file on Update (see EditingCursor.vb).
 Imports System.Data.Common
 
 Namespace RDO
@@ -20,12 +20,6 @@ Namespace RDO
         rdConcurRowVer = 3
         rdConcurValues = 4
         rdConcurBatch = 5
-    End Enum
-
-    Public Enum EditModeConstants
-        rdEditNone = 0
-        rdEditInProgress = 1
-        rdEditAdd = 2
     End Enum
 
     Public Class rdoEngine
@@ -234,11 +228,10 @@ Namespace RDO
 
         Public Property Value As Object
             Get
-                Return m_Resultset.Inner.Fields(m_Name).Value
+                Return m_Resultset.FieldValue(m_Name)
             End Get
             Set(ByVal value As Object)
-                If m_Resultset.EditMode = EditModeConstants.rdEditNone Then Err.Raise(40060, "RDO", "Invalid operation for forward-only cursor, or not in edit mode.")
-                m_Resultset.Inner.Fields(m_Name).Value = value
+                m_Resultset.FieldValue(m_Name) = value
             End Set
         End Property
     End Class
@@ -255,13 +248,7 @@ Namespace RDO
         ''' </summary>
         Default Public ReadOnly Property Item(ByVal name As String) As rdoColumn
             Get
-                Dim adoField As ADODB.Field = Nothing
-                Try
-                    adoField = m_Resultset.Inner.Fields(name)
-                Catch ex As Exception
-                    Err.Raise(40002, "RDO", "Item not found in this collection.")
-                End Try
-                Return New rdoColumn(m_Resultset, adoField.Name)
+                Return New rdoColumn(m_Resultset, m_Resultset.FieldName(name))
             End Get
         End Property
     End Class
@@ -270,47 +257,24 @@ Namespace RDO
         Sub MoveLast(Optional ByVal Options As Object = Nothing)
     End Interface
 
+    ''' <summary>
+    ''' Changes need Edit or AddNew and Update; both mistakes raise error 40060.
+    ''' </summary>
     Public Class rdoResultset
+        Inherits ADODB.EditingCursor
         Implements _rdoResultset
-
-        Private ReadOnly m_Inner As ADODB.Recordset
-        Private m_EditMode As EditModeConstants = EditModeConstants.rdEditNone
 
         Public Property BatchSize As Integer = 15
         Public Property UpdateCriteria As Short
         Public Property UpdateOperation As Short
 
         Friend Sub New(ByVal inner As ADODB.Recordset)
-            m_Inner = inner
+            MyBase.New(inner, "RDO", 40060, 40060, 40002)
         End Sub
-
-        Friend ReadOnly Property Inner As ADODB.Recordset
-            Get
-                Return m_Inner
-            End Get
-        End Property
-
-        Public ReadOnly Property BOF As Boolean
-            Get
-                Return m_Inner.BOF
-            End Get
-        End Property
-
-        Public ReadOnly Property EOF As Boolean
-            Get
-                Return m_Inner.EOF
-            End Get
-        End Property
 
         Public ReadOnly Property EditMode As Integer
             Get
-                Return m_EditMode
-            End Get
-        End Property
-
-        Public ReadOnly Property Updatable As Boolean
-            Get
-                Return m_Inner.LockType <> ADODB.LockTypeEnum.adLockReadOnly
+                Return EditState
             End Get
         End Property
 
@@ -335,55 +299,16 @@ Namespace RDO
             End Get
         End Property
 
-        Private Sub CancelEdit()
-            If m_EditMode <> EditModeConstants.rdEditNone Then m_Inner.CancelUpdate()
-            m_EditMode = EditModeConstants.rdEditNone
+        Public Overrides Sub MoveLast(Optional ByVal Options As Object = Nothing) Implements _rdoResultset.MoveLast
+            MyBase.MoveLast(Options)
         End Sub
 
-        Public Sub MoveFirst()
-            CancelEdit()
-            m_Inner.MoveFirst()
-        End Sub
-
-        Public Sub MoveLast(Optional ByVal Options As Object = Nothing) Implements _rdoResultset.MoveLast
-            CancelEdit()
-            m_Inner.MoveLast()
-        End Sub
-
-        Public Sub MoveNext()
-            CancelEdit()
-            m_Inner.MoveNext()
-        End Sub
-
-        Public Sub MovePrevious()
-            CancelEdit()
-            m_Inner.MovePrevious()
-        End Sub
-
-        Public Sub Edit()
-            If Not Updatable Then Err.Raise(40060, "RDO", "The object is read-only.")
-            m_EditMode = EditModeConstants.rdEditInProgress
-        End Sub
-
-        Public Sub AddNew()
-            If Not Updatable Then Err.Raise(40060, "RDO", "The object is read-only.")
-            m_Inner.AddNew()
-            m_EditMode = EditModeConstants.rdEditAdd
-        End Sub
-
-        Public Sub Update()
-            If m_EditMode = EditModeConstants.rdEditNone Then Err.Raise(40060, "RDO", "Invalid operation, not in edit mode.")
-            m_Inner.Update()
-            m_EditMode = EditModeConstants.rdEditNone
-        End Sub
-
+        ''' <summary>
+        ''' Drops the change in progress.
+        ''' </summary>
         Public Sub Cancel()
-            CancelEdit()
-        End Sub
-
-        Public Sub Close()
-            CancelEdit()
-            m_Inner.Close()
+            If EditState <> 0 Then Inner.CancelUpdate()
+            EditState = 0
         End Sub
     End Class
 
