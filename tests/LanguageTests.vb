@@ -72,6 +72,20 @@ Public Class LanguageTests
     End Sub
 
     <Fact>
+    Public Sub FontHelpersMakeChangedFonts()
+        Dim f As New Font(FontFamily.GenericSansSerif, 10)
+        FontChangeBold6(f, True)
+        FontChangeSize6(f, 14)
+        FontChangeUnderline6(f, True)
+        Assert.True(f.Bold)
+        Assert.True(f.Underline)
+        Assert.Equal(14.0F, f.Size)
+        FontChangeBold6(f, False)
+        Assert.False(f.Bold)
+        Assert.True(f.Underline)
+    End Sub
+
+    <Fact>
     Public Sub ByteStringFunctions()
         ' Each character counts as two bytes.
         Assert.Equal(8, LenB6("ABCD"))

@@ -8,13 +8,25 @@ Public Class StartTests
     ''' </summary>
     <Fact>
     Public Sub SubMainRunsInsideTheStartupLoopAndEndsWithTheLastForm()
+        Assert.Equal({"Main", "Main", "Load", "Activate", "QueryUnload 1", "Unload", "End"}, RunStartProgram(""))
+    End Sub
+
+    ''' <summary>
+    ''' Without the start-up form, Show runs the message loop until the form unloads.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowRunsTheLoopWhenNoneRuns()
+        Assert.Equal({"Main", "Load", "Activate", "QueryUnload 1", "Unload", "End"}, RunStartProgram("show"))
+    End Sub
+
+    Private Shared Function RunStartProgram(ByVal argument As String) As String()
         Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(StartTests).Assembly.Location), "StartProgram.exe")
-        Dim info As New ProcessStartInfo("mono", """" & exe & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim info As New ProcessStartInfo("mono", ControlChars.Quote & exe & ControlChars.Quote & " " & argument) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using proc As Process = Process.Start(info)
             Dim output As String = proc.StandardOutput.ReadToEnd()
             Assert.True(proc.WaitForExit(60000))
-            Assert.Equal({"Main", "Main", "Load", "Activate", "QueryUnload 1", "Unload", "End"}, output.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()).ToArray())
+            Return output.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()).ToArray()
         End Using
-    End Sub
+    End Function
 
 End Class

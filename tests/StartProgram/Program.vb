@@ -1,10 +1,17 @@
 ' Sub Main runs twice: first it starts the message loop, then it runs inside it and shows a
-' form that unloads itself once active. Each step is written to the console.
+' form that unloads itself once active. With the argument "show", Show starts the loop itself.
+' Each step is written to the console.
 Module Program
 
     Sub Main()
         Console.WriteLine("Main")
         VB6SpecialMethods.InitializeVB6Library(Reflection.Assembly.GetExecutingAssembly(), Process.GetCurrentProcess(), Application.OpenForms, My.Application.Info, "", 0, False)
+        If Environment.GetCommandLineArgs().Contains("show") Then
+            Dim direct As New StartForm()
+            direct.Show()
+            Console.WriteLine("End")
+            Exit Sub
+        End If
         If VB6SpecialMethods.InitializeFormChaining6() Then
             Console.WriteLine("End")
             Exit Sub
