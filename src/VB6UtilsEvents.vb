@@ -6,36 +6,52 @@ Imports DorteTia.VB6Library.Events
 ' control array to its form's handler with the element's Index.
 Partial Public NotInheritable Class VB6Utils
 
+    Private Shared ReadOnly DispatcherTypes As New Dictionary(Of Type, Type)
+    Private Shared ReadOnly EventFields As New Dictionary(Of Tuple(Of Type, String), KeyValuePair(Of Type, FieldInfo))
+
     ''' <summary>
     ''' A new dispatcher for a handler type: VB6XxxEventDispatcher for VB6XxxEventHandler, and the
     ''' late-bound VB6EventDispatcher where there is none.
     ''' </summary>
     Friend Shared Function CreateEventDispatcher(ByVal handlerType As Type) As VB6EventDispatcherBase
-        Dim name As String = handlerType.Name
         Dim dispatcherType As Type = Nothing
-        If name.EndsWith("EventHandler") Then
-            dispatcherType = GetType(VB6EventDispatcher).Assembly.GetType("DorteTia.VB6Library.Events." & name.Substring(0, name.Length - "Handler".Length) & "Dispatcher")
-        End If
-        If dispatcherType Is Nothing OrElse Not GetType(VB6EventDispatcherBase).IsAssignableFrom(dispatcherType) Then dispatcherType = GetType(VB6EventDispatcher)
+        SyncLock DispatcherTypes
+            If Not DispatcherTypes.TryGetValue(handlerType, dispatcherType) Then
+                Dim name As String = handlerType.Name
+                If name.EndsWith("EventHandler") Then
+                    dispatcherType = GetType(VB6EventDispatcher).Assembly.GetType("DorteTia.VB6Library.Events." & name.Substring(0, name.Length - "Handler".Length) & "Dispatcher")
+                End If
+                If dispatcherType Is Nothing OrElse Not GetType(VB6EventDispatcherBase).IsAssignableFrom(dispatcherType) Then dispatcherType = GetType(VB6EventDispatcher)
+                DispatcherTypes(handlerType) = dispatcherType
+            End If
+        End SyncLock
         Return CType(Activator.CreateInstance(dispatcherType), VB6EventDispatcherBase)
     End Function
 
     ''' <summary>
-    ''' The delegate behind an event that a class declares with Event, in VB's field EventNameEvent.
+    ''' The delegate behind an event that a class declares with Event, in VB's field EventNameEvent;
+    ''' handlerType is Nothing when the class has no such event.
     ''' </summary>
     Private Shared Function GetEventDelegate(ByVal sender As Object, ByVal eventName As String, ByRef handlerType As Type) As [Delegate]
-        Dim t As Type = sender.GetType()
-        Do While t IsNot Nothing
-            Dim ev As EventInfo = t.GetEvent(eventName, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
-            If ev IsNot Nothing Then
-                handlerType = ev.EventHandlerType
-                Dim fld As FieldInfo = t.GetField(eventName & "Event", BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
-                If fld Is Nothing Then Return Nothing
-                Return CType(fld.GetValue(sender), [Delegate])
+        Dim key As Tuple(Of Type, String) = Tuple.Create(sender.GetType(), eventName)
+        Dim entry As KeyValuePair(Of Type, FieldInfo)
+        SyncLock EventFields
+            If Not EventFields.TryGetValue(key, entry) Then
+                Dim t As Type = sender.GetType()
+                Do While t IsNot Nothing
+                    Dim ev As EventInfo = t.GetEvent(eventName, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
+                    If ev IsNot Nothing Then
+                        entry = New KeyValuePair(Of Type, FieldInfo)(ev.EventHandlerType, t.GetField(eventName & "Event", BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly))
+                        Exit Do
+                    End If
+                    t = t.BaseType
+                Loop
+                EventFields(key) = entry
             End If
-            t = t.BaseType
-        Loop
-        Return Nothing
+        End SyncLock
+        handlerType = entry.Key
+        If entry.Value Is Nothing Then Return Nothing
+        Return CType(entry.Value.GetValue(sender), [Delegate])
     End Function
 
     ''' <summary>
