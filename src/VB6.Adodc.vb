@@ -331,7 +331,7 @@ Public Class VB6Adodc
         IgnoreRecordsetEvents = False
         ' This positions the recordset on its first record. When BOF and EOF are both true the
         ' recordset is empty and is left as it is.
-        If Recordset.BOF AndAlso Not Recordset.EOF Then
+        If Not (Recordset.BOF AndAlso Recordset.EOF) Then
             Recordset.MoveFirst()
         End If
 

@@ -125,10 +125,7 @@ Namespace MSMAPI
                 Return m_Message.Recipients.Count
             End Get
             Set(ByVal value As Integer)
-                Do While m_Message.Recipients.Count < value
-                    m_Message.Recipients.Add(New MailRecipient())
-                Loop
-                If value < m_Message.Recipients.Count Then m_Message.Recipients.RemoveRange(value, m_Message.Recipients.Count - value)
+                Resize(m_Message.Recipients, value)
             End Set
         End Property
 
@@ -140,15 +137,39 @@ Namespace MSMAPI
                 Return m_RecipIndex
             End Get
             Set(ByVal value As Integer)
-                If value < 0 OrElse value > m_Message.Recipients.Count Then Err.Raise(32014, "MAPIMessages", "Invalid recipient index")
-                If value = m_Message.Recipients.Count Then m_Message.Recipients.Add(New MailRecipient())
-                m_RecipIndex = value
+                m_RecipIndex = SelectIndex(m_Message.Recipients, value, 32014, "Invalid recipient index")
             End Set
         End Property
 
+        ''' <summary>
+        ''' Adds or drops items at the end of a list until it holds count of them.
+        ''' </summary>
+        Private Shared Sub Resize(Of T As New)(ByVal list As List(Of T), ByVal count As Integer)
+            Do While list.Count < count
+                list.Add(New T())
+            Loop
+            If count < list.Count Then list.RemoveRange(count, list.Count - count)
+        End Sub
+
+        ''' <summary>
+        ''' An index of a list; one past the end adds an item, and any other outside raises the error.
+        ''' </summary>
+        Private Shared Function SelectIndex(Of T As New)(ByVal list As List(Of T), ByVal index As Integer, ByVal errNumber As Integer, ByVal description As String) As Integer
+            If index < 0 OrElse index > list.Count Then Err.Raise(errNumber, "MAPIMessages", description)
+            If index = list.Count Then list.Add(New T())
+            Return index
+        End Function
+
+        ''' <summary>
+        ''' The item an index points at; an empty list gets its first item.
+        ''' </summary>
+        Private Shared Function Current(Of T As New)(ByVal list As List(Of T), ByVal index As Integer) As T
+            If list.Count = 0 Then list.Add(New T())
+            Return list(index)
+        End Function
+
         Private Function Recipient() As MailRecipient
-            If m_Message.Recipients.Count = 0 Then m_Message.Recipients.Add(New MailRecipient())
-            Return m_Message.Recipients(m_RecipIndex)
+            Return Current(m_Message.Recipients, m_RecipIndex)
         End Function
 
         Public Property RecipAddress As String
@@ -183,10 +204,7 @@ Namespace MSMAPI
                 Return m_Message.Attachments.Count
             End Get
             Set(ByVal value As Integer)
-                Do While m_Message.Attachments.Count < value
-                    m_Message.Attachments.Add(New MailAttachment())
-                Loop
-                If value < m_Message.Attachments.Count Then m_Message.Attachments.RemoveRange(value, m_Message.Attachments.Count - value)
+                Resize(m_Message.Attachments, value)
             End Set
         End Property
 
@@ -195,15 +213,12 @@ Namespace MSMAPI
                 Return m_AttachmentIndex
             End Get
             Set(ByVal value As Integer)
-                If value < 0 OrElse value > m_Message.Attachments.Count Then Err.Raise(32013, "MAPIMessages", "Invalid attachment index")
-                If value = m_Message.Attachments.Count Then m_Message.Attachments.Add(New MailAttachment())
-                m_AttachmentIndex = value
+                m_AttachmentIndex = SelectIndex(m_Message.Attachments, value, 32013, "Invalid attachment index")
             End Set
         End Property
 
         Private Function Attachment() As MailAttachment
-            If m_Message.Attachments.Count = 0 Then m_Message.Attachments.Add(New MailAttachment())
-            Return m_Message.Attachments(m_AttachmentIndex)
+            Return Current(m_Message.Attachments, m_AttachmentIndex)
         End Function
 
         Public Property AttachmentName As String

@@ -40,18 +40,35 @@ Public Class DataTests
         Return frm
     End Function
 
+    ''' <summary>
+    ''' An ADO data control on the form, over the database file and the record source.
+    ''' </summary>
+    Private Shared Function AddAdodc(ByVal frm As VB6Form, ByVal file As String, ByVal recordSource As String) As VB6Adodc
+        Dim adodc As New VB6Adodc()
+        frm.Controls.Add(adodc)
+        adodc.ConnectionString = "Data Source=" & file
+        adodc.RecordSource = recordSource
+        Return adodc
+    End Function
+
+    ''' <summary>
+    ''' A text box on the form, bound to a field of a data control.
+    ''' </summary>
+    Private Shared Function AddBoundTextBox(ByVal frm As VB6Form, ByVal dataSource As Object, ByVal field As String) As VB6TextBox
+        Dim txt As New VB6TextBox() With {.DataField = field}
+        frm.Controls.Add(txt)
+        txt.DataSource = dataSource
+        Return txt
+    End Function
+
     <Fact>
     Public Sub AdoDataControlBindsTextBoxesAndWritesEditsBack()
         Dim file As String = NewDatabase()
         Using frm As VB6Form = NewForm()
-            Dim adodc As New VB6Adodc()
-            Dim txtName As New VB6TextBox() With {.DataField = "name"}
-            Dim txtAge As New VB6TextBox() With {.DataField = "age"}
-            frm.Controls.AddRange(New Control() {adodc, txtName, txtAge})
+            Dim adodc As VB6Adodc = AddAdodc(frm, file, "SELECT * FROM people ORDER BY id")
             adodc.ConnectionString = "Provider=SQLite;Data Source=" & file
-            adodc.RecordSource = "SELECT * FROM people ORDER BY id"
-            txtName.DataSource = adodc
-            txtAge.DataSource = adodc
+            Dim txtName As VB6TextBox = AddBoundTextBox(frm, adodc, "name")
+            Dim txtAge As VB6TextBox = AddBoundTextBox(frm, adodc, "age")
             adodc.Refresh()
             Assert.Equal("Ann", txtName.Text)
             Assert.Equal("30", txtAge.Text)
@@ -87,11 +104,10 @@ Public Class DataTests
         Dim file As String = NewDatabase()
         Using frm As VB6Form = NewForm()
             Dim data As New VB6Data()
-            Dim txtName As New VB6TextBox() With {.DataField = "name"}
-            frm.Controls.AddRange(New Control() {data, txtName})
+            frm.Controls.Add(data)
             data.DatabaseName = file
             data.RecordSource = "SELECT * FROM people ORDER BY id"
-            txtName.DataSource = data
+            Dim txtName As VB6TextBox = AddBoundTextBox(frm, data, "name")
             data.Refresh()
             Assert.Equal("Ann", txtName.Text)
             txtName.Text = "Annie"
@@ -108,12 +124,11 @@ Public Class DataTests
         Dim file As String = NewDatabase()
         Using frm As VB6Form = NewForm()
             Dim rdc As New VB6RemoteData()
-            Dim txtAge As New VB6TextBox() With {.DataField = "age"}
-            frm.Controls.AddRange(New Control() {rdc, txtAge})
+            frm.Controls.Add(rdc)
             rdc.Connect = "Data Source=" & file
             rdc.SQL = "SELECT * FROM people ORDER BY id"
             rdc.LockType = MSRDC.LockTypeConstants.rdConcurRowVer
-            txtAge.DataSource = rdc
+            Dim txtAge As VB6TextBox = AddBoundTextBox(frm, rdc, "age")
             rdc.Refresh()
             Assert.Equal("30", txtAge.Text)
             Click(rdc, "btnMoveLast")
@@ -129,11 +144,9 @@ Public Class DataTests
     Public Sub DataComboFillsFromRowSourceAndGivesBoundText()
         Dim file As String = NewDatabase()
         Using frm As VB6Form = NewForm()
-            Dim adodc As New VB6Adodc()
+            Dim adodc As VB6Adodc = AddAdodc(frm, file, "SELECT id, name FROM people ORDER BY name")
             Dim combo As New VB6DataCombo()
-            frm.Controls.AddRange(New Control() {adodc, combo})
-            adodc.ConnectionString = "Data Source=" & file
-            adodc.RecordSource = "SELECT id, name FROM people ORDER BY name"
+            frm.Controls.Add(combo)
             combo.ListField = "name"
             combo.BoundColumn = "id"
             combo.RowSource = adodc
@@ -173,14 +186,10 @@ Public Class DataTests
     Public Sub DataFormatTurnsTheFieldIntoTheShownText()
         Dim file As String = NewDatabase()
         Using frm As VB6Form = NewForm()
-            Dim adodc As New VB6Adodc()
-            Dim txtAge As New VB6TextBox() With {.DataField = "age"}
+            Dim adodc As VB6Adodc = AddAdodc(frm, file, "people")
+            Dim txtAge As VB6TextBox = AddBoundTextBox(frm, adodc, "age")
             txtAge.DataFormat.Type = VB6StdDataFormat.FormatType.fmtCustom
             txtAge.DataFormat.Format = "0.00"
-            frm.Controls.AddRange(New Control() {adodc, txtAge})
-            adodc.ConnectionString = "Data Source=" & file
-            adodc.RecordSource = "people"
-            txtAge.DataSource = adodc
             adodc.Refresh()
             Assert.Equal(Format(30, "0.00"), txtAge.Text)
         End Using
