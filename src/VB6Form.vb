@@ -1536,7 +1536,7 @@ Public Partial Class VB6Form
                 ' anything covering it is printed as well.
                 gr2.CopyFromScreen(PointToScreen(New Point(formRect.Left, formRect.Top)), New Point(0, 0), New Size(formRect.Width, formRect.Height))
             End Using
-            Printer6.PaintPicture(bmp, 0, 0, bmp.Width, bmp.Height, -32768, -32768, -32768, -32768, 0)
+            Printer6.PaintPicture(bmp, 0, 0, bmp.Width * Screen6.TwipsPerPixelX, bmp.Height * Screen6.TwipsPerPixelY, -32768, -32768, -32768, -32768, 0)
             Printer6.EndDoc()
         End Using
     End Sub

@@ -100,9 +100,9 @@ Public Class VB6UserDocument
                     PointToScreen(New Point(ClientRectangle.Left, ClientRectangle.Top)),
                     New Point(0, 0), New Size(ClientRectangle.Width, ClientRectangle.Height))
             End Using
-            ' The image is placed at 0, 0 with its pixel size as width and height. EndDoc follows
+            ' The image is placed at 0, 0 at its pixel size, given to the printer in twips. EndDoc follows
             ' at once, so each call ends its own print job.
-            Printer6.PaintPicture(bmp, 0, 0, bmp.Width, bmp.Height, -32768, -32768, -32768, -32768, 0)
+            Printer6.PaintPicture(bmp, 0, 0, bmp.Width * Screen6.TwipsPerPixelX, bmp.Height * Screen6.TwipsPerPixelY, -32768, -32768, -32768, -32768, 0)
             Printer6.EndDoc()
         End Using
     End Sub ' (Sub) Outputs an image of the UserDocument to the Printer object.

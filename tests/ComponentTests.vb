@@ -45,6 +45,20 @@ Public Class ComponentTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UserDocumentPrintsWhatItShows()
+        Using frm As New VB6Form()
+            Dim doc As New VB6UserDocument() With {.Size = New Size(60, 40), .BackColor = Color.Blue}
+            frm.Controls.Add(doc)
+            CType(frm, Form).Show()
+            Application.DoEvents()
+            Dim before As Integer = Printer6.PrintedPages.Count
+            doc.PrintForm()
+            Assert.Equal(before + 1, Printer6.PrintedPages.Count)
+            Assert.Equal(Color.Blue.ToArgb(), Printer6.PrintedPages(before).GetPixel(30, 20).ToArgb())
+        End Using
+    End Sub
+
     Public Class TestMdiForm
         Inherits VB6MdiForm
     End Class

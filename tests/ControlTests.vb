@@ -90,6 +90,19 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub ImageShowsOnlyWithAPictureAndTakesItsSize()
+        Using frm As VB6Form = NewForm()
+            Dim img As New VB6Image()
+            frm.Controls.Add(img)
+            Assert.True(img.Visible)
+            Assert.False(CType(img, Control).Visible)
+            img.Picture = New Bitmap(30, 20)
+            Assert.True(CType(img, Control).Visible)
+            Assert.Equal(New Size(30, 20), img.Size)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PictureBoxDrawsIntoItsImage()
         Using frm As VB6Form = NewForm()
             Dim pic As New VB6PictureBox()

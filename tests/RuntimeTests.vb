@@ -58,6 +58,36 @@ Public Class RuntimeTests
         Assert.Equal(before, Forms6.Count)
     End Sub
 
+    ''' <summary>
+    ''' Answers the first dialog with the given title from a timer, as a user would.
+    ''' </summary>
+    Private Shared Sub AnswerDialog(ByVal title As String, ByVal typed As String)
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms
+                    If f.Text = title AndAlso f.Visible Then
+                        answer.Stop()
+                        For Each c As Control In f.Controls
+                            If TypeOf c Is TextBox Then c.Text = typed
+                        Next
+                        f.AcceptButton.PerformClick()
+                        Exit For
+                    End If
+                Next
+            End Sub
+        answer.Start()
+    End Sub
+
+    <Fact>
+    Public Sub MsgBoxAndInputBoxGiveTheUsersAnswer()
+        StartLibrary()
+        AnswerDialog("Question", Nothing)
+        Assert.Equal(MsgBoxResult.Ok, MsgBox6("Go on?", MsgBoxStyle.OkCancel, "Question"))
+        AnswerDialog("Name", "Ann")
+        Assert.Equal("Ann", InputBox6("Your name:", "Name", "Bob"))
+    End Sub
+
     <Fact>
     Public Sub PrinterKeepsThePagesOfEachDocument()
         Dim printer As New VB6Printer()
