@@ -70,27 +70,16 @@ Namespace DAO
     End Class
 
     Public Class Field
-        Private ReadOnly m_Recordset As Recordset
-        Private ReadOnly m_Name As String
+        Inherits ADODB.CursorColumn
 
         Friend Sub New(ByVal rs As Recordset, ByVal name As String)
-            m_Recordset = rs
-            m_Name = name
+            MyBase.New(rs, name)
         End Sub
 
         Public ReadOnly Property Name As String
             Get
-                Return m_Name
+                Return ColumnName
             End Get
-        End Property
-
-        Public Property Value As Object
-            Get
-                Return m_Recordset.FieldValue(m_Name)
-            End Get
-            Set(ByVal value As Object)
-                m_Recordset.FieldValue(m_Name) = value
-            End Set
         End Property
     End Class
 

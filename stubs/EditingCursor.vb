@@ -125,4 +125,27 @@ Namespace ADODB
         End Property
     End Class
 
+    ''' <summary>
+    ''' A column of the current row, read and changed through its cursor: DAO's Field and RDO's
+    ''' rdoColumn.
+    ''' </summary>
+    Public MustInherit Class CursorColumn
+        Private ReadOnly m_Cursor As EditingCursor
+        Protected ReadOnly ColumnName As String
+
+        Protected Sub New(ByVal cursor As EditingCursor, ByVal name As String)
+            m_Cursor = cursor
+            ColumnName = name
+        End Sub
+
+        Public Property Value As Object
+            Get
+                Return m_Cursor.FieldValue(ColumnName)
+            End Get
+            Set(ByVal value As Object)
+                m_Cursor.FieldValue(ColumnName) = value
+            End Set
+        End Property
+    End Class
+
 End Namespace

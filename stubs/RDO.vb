@@ -218,22 +218,11 @@ Namespace RDO
     End Class
 
     Public Class rdoColumn
-        Private ReadOnly m_Resultset As rdoResultset
-        Private ReadOnly m_Name As String
+        Inherits ADODB.CursorColumn
 
         Friend Sub New(ByVal rs As rdoResultset, ByVal name As String)
-            m_Resultset = rs
-            m_Name = name
+            MyBase.New(rs, name)
         End Sub
-
-        Public Property Value As Object
-            Get
-                Return m_Resultset.FieldValue(m_Name)
-            End Get
-            Set(ByVal value As Object)
-                m_Resultset.FieldValue(m_Name) = value
-            End Set
-        End Property
     End Class
 
     Public Class rdoColumns
