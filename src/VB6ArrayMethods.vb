@@ -194,11 +194,11 @@ Public Module VB6ArrayMethods
         Else
             ' AndAlso binds tighter than OrElse, so this reads as two separate tests. Rank 2 or
             ' more compares bounds(1), the first upper bound; rank 3 or more also compares
-            ' bounds(3), the second upper bound.
+            ' bounds(3), the second upper bound. UBound counts ranks from 1.
             If array.Rank >= 2 AndAlso _
-                array.UBound(0) <> bounds(1) OrElse _
+                array.UBound(1) <> bounds(1) OrElse _
                 array.Rank >= 3 AndAlso _
-                array.UBound(1) <> bounds(3) Then Err.Raise(9) ' Subscript out of range
+                array.UBound(2) <> bounds(3) Then Err.Raise(9) ' Subscript out of range
             ' No element construction happens in this path.
             array.ReDimPreserve(bounds)
         End If

@@ -92,9 +92,7 @@ Public Class VB6Dictionary
                 Add(key, value)
             Else
                 m_Hashtable(key) = value
-                ' The lists are searched by the key's string form, while the hashtable uses
-                ' the key itself.
-                Dim index As Integer = GetKeyIndex(key.ToString)
+                Dim index As Integer = GetKeyIndex(key)
                 If index > -1 Then m_Items(index) = value
             End If
         End Set
@@ -111,7 +109,7 @@ Public Class VB6Dictionary
             ' The item is kept, and the pair is removed and re-added at the same index, so the
             ' order does not change. A value of Nothing keeps the old key. A missing key
             ' raises error 32811.
-            Dim index As Integer = GetKeyIndex(k.ToString)
+            Dim index As Integer = GetKeyIndex(k)
             If index > -1 Then
                 Dim currentItem = m_Items(index)
                 Remove(k)
@@ -131,7 +129,7 @@ Public Class VB6Dictionary
     Public Sub Remove(key As Object)
         ' The position is found through GetKeyIndex, so in text mode "ABC" removes the pair
         ' stored under "abc".
-        Dim index As Integer = GetKeyIndex(key.ToString)
+        Dim index As Integer = GetKeyIndex(key)
         If index > -1 Then
             m_Keys.RemoveAt(index)
             m_Items.RemoveAt(index)
@@ -153,7 +151,7 @@ Public Class VB6Dictionary
     ''' an exact match. Text mode tries an exact match first, then compares each key's lowercase
     ''' string, so "ABC" finds "abc".
     ''' </summary>
-    Private Function GetKeyIndex(ByVal key As String) As Integer
+    Private Function GetKeyIndex(ByVal key As Object) As Integer
         Dim item As Integer
         If m_CompareMode = Scripting.CompareMethod.BinaryCompare Then
             'Binnary comparaison
@@ -164,7 +162,7 @@ Public Class VB6Dictionary
             If item > -1 Then
                 Return item
             Else
-                key = key.ToLower
+                key = key.ToString.ToLower
                 For i As Integer = 0 To m_Keys.Count - 1
                     If m_Keys(i).ToString.ToLower = key Then Return i
                 Next

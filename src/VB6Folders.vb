@@ -10,12 +10,12 @@ Partial Public Class VB6Folders
     Private FolderPath As String
 
     ''' <summary>
-    ''' Holds only the immediate subfolders, keyed by the full path that GetDirectories returns.
+    ''' Holds only the immediate subfolders, keyed by their names.
     ''' </summary>
     Friend Sub New(path As String)
         FolderPath = path
         For Each folderName In IO.Directory.GetDirectories(path)
-            MyBase.Add(folderName, New VB6Folder(folderName))
+            MyBase.Add(IO.Path.GetFileName(folderName), New VB6Folder(folderName))
         Next
     End Sub
 

@@ -256,18 +256,18 @@ Public Module VB6Methods
     ''' Left-aligns string data within a variable.
     ''' </summary>
     Public Sub LSet6(ByRef [var] As String, ByVal value As String)
-        ' The result takes the current length of var. For example, var "abcde" and value "ab" give
-        ' "ab   ". A var of Nothing throws here.
-        [var] = value.PadRight([var].Length)
+        ' The result takes the current length of var, cut or padded. For example, var "abcde" and
+        ' value "ab" give "ab   ". A var of Nothing throws here.
+        [var] = value.PadRight([var].Length).Substring(0, [var].Length)
     End Sub
 
     ''' <summary>
     ''' Right-aligns string data within a string variable.
     ''' </summary>
     Public Sub RSet6(ByRef [var] As String, ByVal value As String)
-        ' Pads on the left to the current length of var. For example, var "abcde" and value "ab"
-        ' give "   ab".
-        [var] = value.PadLeft([var].Length)
+        ' Pads on the left to the current length of var; a longer value keeps its leftmost
+        ' characters. For example, var "abcde" and value "ab" give "   ab".
+        [var] = value.PadLeft([var].Length).Substring(0, [var].Length)
     End Sub
 
     ''' <summary>
@@ -593,27 +593,28 @@ Public Module VB6Methods
             Dim value As Date = CDate6(expression)
             expression = value
 
-            ' AMPM becomes the 12-hour designator, otherwise h uses the 24-hour clock
-            If style.ToLower.Contains("ampm") Then
-                ' With AMPM the h letters are left as they are. Without it, every h becomes H, the
-                ' 24-hour specifier.
+            ' AMPM, AM/PM or A/P makes h the 12-hour clock, otherwise h uses the 24-hour clock
+            If Regex.IsMatch(style, "AMPM|AM/PM|A/P", RegexOptions.IgnoreCase) Then
+                ' AMPM is the locale's designator; AM/PM and A/P give the half written in the
+                ' style's own case, escaped so that no later rule reads its letters.
                 style = Regex.Replace(style, "AMPM", "tt", RegexOptions.IgnoreCase)
+                style = Regex.Replace(style, "AM/PM|A/P", Function(m) Regex.Replace(m.Value.Split("/"c)(If(value.Hour < 12, 0, 1)), "(.)", "\$1"), RegexOptions.IgnoreCase)
             Else
                 style = style.Replace("h", "H")
             End If
 
-            ' mm not preceded by an hour is the month
-            style = style.Replace("mmmm", "MMMM").Replace("mmm", "MMM")
-            ' An mm with no H anywhere before it is taken as the month. For example, "dd/mm/yyyy
-            ' HH:mm" gives "dd/MM/yyyy HH:mm".
-            style = Regex.Replace(style, "(?<!H.*)mm", "MM")
+            ' m or mm right after h or hh is the minute, any other m the month: "dd/mm/yyyy hh:mm"
+            ' gives "dd/MM/yyyy HH:mm"; n is always the minute.
+            style = Regex.Replace(style, "(?<!\\)(?<hour>[hH][^a-zA-Z]*)?m+", _
+                Function(m) If(m.Groups("hour").Success AndAlso m.Length - m.Groups("hour").Length <= 2, m.Value, m.Groups("hour").Value & m.Value.Substring(m.Groups("hour").Length).ToUpper()))
+            style = Regex.Replace(style, "(?<!\\)n", "m")
 
             ' ww is always used for the week of year, w for the day of week 
             style = Regex.Replace(style, "(?<!\\)ww", _
                 DatePart(DateInterval.WeekOfYear, value).ToString(), RegexOptions.IgnoreCase)
-            ' w becomes the .NET DayOfWeek number, so Sunday gives 0.
+            ' w is the day of the week, Sunday 1.
             style = Regex.Replace(style, "(?<!\\)w", _
-                CInt(value.DayOfWeek).ToString(), RegexOptions.IgnoreCase)
+                (CInt(value.DayOfWeek) + 1).ToString(), RegexOptions.IgnoreCase)
 
             ' y is used for the day of year
             style = Regex.Replace(style, "(?<![\\y])y(?!y)", _
@@ -622,6 +623,8 @@ Public Module VB6Methods
             ' q is used for the quarter
             style = Regex.Replace(style, "(?<![\\q])q(?!q)", _
                 ((value.Month + 2) \ 3).ToString, RegexOptions.IgnoreCase)
+            ' One letter alone would be a .NET standard format
+            If style.Length = 1 Then style = "%" & style
         End If
 
         ' This calls the .NET Framework
@@ -725,6 +728,7 @@ Public Module VB6Methods
     ''' Returns a VariantType Long value indicating the subtype of a variable.
     ''' </summary>
     Public Function VarType6(ByVal value As Object) As VariantType
+        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
         ' Nothing maps to Empty.
         If value Is Nothing Then Return VariantType.Empty
 
@@ -735,8 +739,6 @@ Public Module VB6Methods
             ' result combines the Array flag with the element's VarType.
             Return VariantType.Array Or VB6Variant.GetVarType(t.GetGenericArguments(0))
         End If
-
-        If TypeOf value Is VB6Variant Then value = CType(value, VB6Variant).Value
 
         Return VB6Variant.GetVarType(value.GetType())
     End Function
@@ -898,6 +900,7 @@ Public Module VB6Methods
                 End If
             End If
 
+            Debug.Write(value)
             ' Now change the current column position 
             Dim index As Integer = value.LastIndexOf(ChrW(10))
             ' Without a line feed the column moves by the text length. After one, it counts only

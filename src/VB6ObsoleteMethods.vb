@@ -49,7 +49,7 @@ Public Module VB6ObsoleteMethods
 	''' </summary>
 	<Obsolete("The ChrB function isn't supported. The ChrB6 replacement method behaves like Chr, except it takes a Byte value. In VB2005, encoding and decoding functions in the System.Text namespace replace this functionality.")>
 	Public Function ChrB6(code As Byte) As String
-		Return Text.Encoding.Unicode.GetString(New Byte() {code})
+		Return Chr(code)
 	End Function
 	''' <summary>
 	''' VB obsolete method

@@ -416,10 +416,10 @@ Public Structure VB6Variant
       Return var
 
     ElseIf var.Type = VariantType.Empty OrElse var.Type = VariantType.Null Then
-      Return New VB6Variant("" & var2)
+      Return "" & var2
 
     ElseIf var2.Type = VariantType.Empty OrElse var2.Type = VariantType.Null Then
-      Return New VB6Variant(var & "")
+      Return var & ""
 
     Else
       Return New VB6Variant(var.ToString() + var2.ToString())
@@ -872,8 +872,8 @@ Public Structure VB6Variant
   End Operator
 
   ''' <summary>
-  ''' Adding text accepts only Empty or String on the left, and Null stays Null. Any numeric or date
-  ''' value raises error 13 here.
+  ''' Adding text joins it to an Empty or String on the left, and Null stays Null. Any other value
+  ''' adds the text as a number, and text that isn't numeric raises error 13.
   ''' </summary>
   Public Shared Operator +(ByVal var As VB6Variant, ByVal str As String) As VB6Variant
     Select Case var.Type
@@ -887,6 +887,7 @@ Public Structure VB6Variant
         Return New VB6Variant(CStr(var.Value) + str)
 
       Case Else
+        If Information.IsNumeric(str) Then Return var + CDbl(str)
         Err.Raise(13)
     End Select
 

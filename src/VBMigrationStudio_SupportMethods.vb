@@ -102,7 +102,8 @@ Public Module VBMigrationStudio_SupportMethods
         ElseIf TypeOf value Is Byte() Then
             Return ByteArrayToString6(CType(value, Byte()))
         Else
-            Return VB6Methods.Str6(value)
+            ' A number or a date without the leading space that Str gives it.
+            Return VB6Methods.Str6(value).TrimStart()
         End If
     End Function
 
@@ -372,9 +373,11 @@ Public Module VBMigrationStudio_SupportMethods
     Private Function Compare6(ByVal value1 As Object, ByVal value2 As Object) As Integer
         If IsEmpty6(value1) Then
             If IsEmpty6(value2) Then Return 0
-            Return -1
+            Return -Compare6(value2, value1)
         ElseIf IsEmpty6(value2) Then
-            Return 1
+            ' Empty compares as "" with a string and as 0 with any other value.
+            If VB6Methods.VarType6(value1) = VariantType.String Then Return value1.ToString.CompareTo("")
+            value2 = 0
         End If
         If IsObject6(value1) OrElse IsObject6(value2) Then
             Err.Raise(13)

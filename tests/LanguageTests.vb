@@ -94,4 +94,80 @@ Public Class LanguageTests
         Assert.Equal("AB", LeftB6("ABCD", 4))
     End Sub
 
+    <Fact>
+    Public Sub FormatSpeaksVB6DateFormats()
+        Dim d As Date = #3/5/2024 2:07:09 PM#
+        Assert.Equal("2024-03-05 14:07:09", Format6(d, "yyyy-mm-dd hh:nn:ss"))
+        Assert.Equal("2:07 PM", Format6(d, "h:mm AM/PM"))
+        Assert.Equal("2:07 p", Format6(d, "h:mm a/p"))
+        Assert.Equal("02:07 PM", Format6(d, "hh:mm AMPM"))
+        Assert.Equal("1", Format6(d, "q"))
+        Assert.Equal("3", Format6(d, "w"))
+    End Sub
+
+    <Fact>
+    Public Sub LSetAndRSetKeepTheLengthOfTheVariable()
+        Dim s As String = "abc"
+        LSet6(s, "123456")
+        Assert.Equal("123", s)
+        RSet6(s, "123456")
+        Assert.Equal("123", s)
+        s = "abcde"
+        LSet6(s, "ab")
+        Assert.Equal("ab   ", s)
+        s = "abcde"
+        RSet6(s, "ab")
+        Assert.Equal("   ab", s)
+    End Sub
+
+    <Fact>
+    Public Sub VariantsConvertAndCompareAsVB6()
+        Assert.Equal("5", CStr6(5))
+        Assert.Equal("2.5", CStr6(2.5))
+        Assert.Equal(VariantType.Empty, VarType6(New VB6Variant(Nothing)))
+        Dim joined As VB6Variant = New VB6Variant("abc") & New VB6Variant(DBNull.Value)
+        Assert.Equal(VariantType.String, VarType6(joined))
+        Assert.Equal("abc", joined.ToString())
+        Dim sum As VB6Variant = New VB6Variant("3") + New VB6Variant(4)
+        Assert.Equal(VariantType.Double, VarType6(sum))
+        Assert.Equal("7", sum.ToString())
+        Assert.Equal(13, ErrorNumber(Sub() sum = New VB6Variant("abc") + New VB6Variant(4)))
+        Assert.Equal(True, Equal6(VB6Empty, 0))
+        Assert.Equal(True, Equal6(VB6Empty, ""))
+        Assert.Equal(False, Equal6("x", VB6Empty))
+        Assert.Equal("A", ChrB6(65))
+    End Sub
+
+    <Fact>
+    Public Sub RedimPreserveKeepsTheFirstRankOfTwo()
+        Dim arr As New VB6Array(Of Integer)(1, 3, -2, 2)
+        arr(3, 2) = 32
+        RedimPreserve6(arr, 1, 3, -2, 4)
+        Assert.Equal(32, arr(3, 2))
+        Assert.Equal(4, arr.UBound(2))
+        Assert.Equal(9, ErrorNumber(Sub() RedimPreserve6(arr, 1, 4, -2, 4)))
+    End Sub
+
+    <Fact>
+    Public Sub DebugPrintWritesTheTextInPrintZones()
+        Dim writer As New IO.StringWriter()
+        Dim listener As New TextWriterTraceListener(writer)
+        Trace.Listeners.Add(listener)
+        Try
+            DebugPrint6("Total:", New TabInfo(-1), 42)
+            DebugPrintLine6()
+        Finally
+            Trace.Listeners.Remove(listener)
+        End Try
+        Assert.StartsWith("Total:  42", writer.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub OleSystemColorsMapBothWays()
+        Assert.Equal(SystemColors.Control, FromOleColor6(&H8000000F))
+        Assert.Equal(SystemColors.Window, FromOleColor6(&H80000005))
+        Assert.Equal(SystemColors.Window, FromOleColor6(ToOleColor6(SystemColors.Window)))
+        Assert.Equal(&H80000008, ToOleColor6(SystemColors.WindowText))
+    End Sub
+
 End Class

@@ -176,6 +176,14 @@ Public Class RuntimeTests
         Assert.Equal({CObj(5)}, t.Items())
         t.Remove("key")
         Assert.Equal(0, t.Count)
+        ' Numeric keys are looked up by the key itself.
+        Dim n As New VB6Dictionary()
+        n.Add(101, "Ann")
+        n.Add(202, "Al")
+        n(202) = "Bob"
+        Assert.Equal({CObj("Ann"), "Bob"}, n.Items())
+        n.Remove(101)
+        Assert.Equal({CObj(202)}, n.Keys())
     End Sub
 
     <Fact>
@@ -202,7 +210,7 @@ Public Class RuntimeTests
 
         Dim f As VB6Folder = fso.GetFolder(folder)
         Assert.Equal(1, f.SubFolders.Count)
-        Assert.Equal(1, f.SubFolders(0).Files.Count)
+        Assert.Equal(1, f.SubFolders("sub").Files.Count)
         fso.CopyFile(Path.Combine(folder, "sub", "*.txt"), folder)
         Assert.True(fso.FileExists(Path.Combine(folder, "t.txt")))
         Assert.Equal("t", fso.GetBaseName(Path.Combine(folder, "t.txt")))
