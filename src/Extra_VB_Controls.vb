@@ -444,11 +444,11 @@ Public Class VB6ScriptControl
     Private Sub Control_Error() Handles Control.Error
         ' The dispatcher is given the native name "Error", not ErrorEvent6. The class attribute's
         ' TranslateEvents supplies the mapping between the two.
-        VB6EventDispatcher.Raise(Me, NameOf(ErrorEvent6))
+        VB6EventDispatcher.Raise(Me, "Error")
     End Sub
     Public Event TimeoutEvent6 As VB6EventHandler
     Private Sub Control_Timeout() Handles Control.Timeout
         ' The native name "Timeout" likewise relies on TranslateEvents to reach TimeoutEvent6.
-        VB6EventDispatcher.Raise(Me, NameOf(TimeoutEvent6))
+        VB6EventDispatcher.Raise(Me, "Timeout")
     End Sub
 End Class

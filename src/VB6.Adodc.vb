@@ -561,6 +561,9 @@ Public Class VB6Adodc
         Try
             UpdatingBoundControls = True
             VB6Utils.UpdateDataSource(Recordset, ctrl, otherBoundControls)
+        Catch ex As Exception
+            ' A value the field can't take raises the Error event, as the other update errors do.
+            ShowError()
         Finally
             UpdatingBoundControls = False
         End Try

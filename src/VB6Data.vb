@@ -222,9 +222,7 @@ Public Class VB6Data
     Public ReadOnly Property EditMode() As Integer
         Get
             If Recordset IsNot Nothing Then
-                If Not Recordset.BOF AndAlso Recordset.EOF Then
-                    Return Recordset.EditMode
-                End If
+                Return Recordset.EditMode
             End If
             Return DAO.EditModeEnum.dbEditNone
         End Get

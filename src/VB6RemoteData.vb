@@ -380,8 +380,7 @@ Public Class VB6RemoteData
     Public ReadOnly Property EditMode As Integer
         Get
             If Not Resultset Is Nothing Then
-                If Not Resultset.BOF AndAlso _
-                    Resultset.EOF Then Return Resultset.EditMode
+                Return Resultset.EditMode
             End If
             Return 0
         End Get

@@ -43,7 +43,7 @@ Public Class VB6StdDataFormat
         value = dataValue.Value
         If value Is Nothing OrElse TypeOf value Is DBNull Then Return If(Type = FormatType.fmtCheckbox, 2, NullValue)
         Select Case Type
-            Case FormatType.fmtCustom : Return Microsoft.VisualBasic.Format(value, Me.Format)
+            Case FormatType.fmtCustom : Return VB6Methods.Format6(value, Me.Format)
             Case FormatType.fmtBoolean : Return If(CBool(value), TrueValue, FalseValue)
             Case FormatType.fmtCheckbox : Return If(CBool(value), 1, 0)
             Case Else : Return value
@@ -81,6 +81,8 @@ Public Class VB6StdDataFormat
         If value Is Nothing OrElse TypeOf value Is DBNull Then Return DBNull.Value
         If field.Type Is GetType(String) Then Return CStr(value)
         If TypeOf value Is String AndAlso CStr(value) = "" Then Return DBNull.Value
+        ' Text is read as VB reads a number, so "$2,600.00" gives 2600; text that isn't one raises 13.
+        If TypeOf value Is String AndAlso System.Type.GetTypeCode(field.Type) >= TypeCode.SByte AndAlso System.Type.GetTypeCode(field.Type) <= TypeCode.Decimal Then value = CDec(value)
         Return Convert.ChangeType(value, field.Type)
     End Function
 

@@ -13,6 +13,10 @@ Partial Public NotInheritable Class VB6Utils
             CType(dataSource, IVB6DataSourceClass).GetDataMember(dataMember, data)
             If data IsNot Nothing Then Return GetRealDataSource(data, dataMember)
         End If
+        If TypeOf dataSource Is VB6DataEnvironment Then
+            ' A data environment's command binds through the recordset that the command fills.
+            Return GetRealDataSource(CType(dataSource, VB6DataEnvironment).Recordsets.FirstOrDefault(Function(rs) TypeOf rs.Source Is ADODB.Command AndAlso String.Equals(CType(rs.Source, ADODB.Command).Name, dataMember, StringComparison.OrdinalIgnoreCase)), dataMember)
+        End If
         If TypeOf dataSource Is IVB6DataSource Then Return CType(dataSource, IVB6DataSource)
         If TypeOf dataSource Is ADODB.Recordset Then Return VB6DataSourceWrapper.Create(CType(dataSource, ADODB.Recordset), dataSource)
         Return Nothing

@@ -38,6 +38,9 @@ Partial Public NotInheritable Class VB6Utils
         SyncLock EventFields
             If Not EventFields.TryGetValue(key, entry) Then
                 Dim t As Type = sender.GetType()
+                ' The class's VB6Object attribute maps a native name, such as Error, to its event.
+                Dim attr As VB6ObjectAttribute = Nothing
+                If Functions.TryGetCustomAttribute(t, attr) Then eventName = attr.GetTranslatedEventsDict().GetValue(eventName, eventName)
                 Do While t IsNot Nothing
                     Dim ev As EventInfo = t.GetEvent(eventName, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
                     If ev IsNot Nothing Then

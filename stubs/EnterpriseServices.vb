@@ -48,8 +48,11 @@ Namespace System.EnterpriseServices
         Public Shared Property MyTransactionVote As TransactionVote = TransactionVote.Commit
         Public Shared Property DeactivateOnReturn As Boolean
 
+        ''' <summary>
+        ''' With role-based security off, as here, every caller is in every role.
+        ''' </summary>
         Public Shared Function IsCallerInRole(ByVal role As String) As Boolean
-            Return False
+            Return Not IsSecurityEnabled
         End Function
 
         ''' <summary>

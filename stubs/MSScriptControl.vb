@@ -146,12 +146,31 @@ Namespace MSScriptControl
             Dim lang As String = If(Language, "").ToUpperInvariant()
             If lang <> "JSCRIPT" AndAlso lang <> "JAVASCRIPT" Then Err.Raise(438, "ScriptControl", "Object doesn't support this property or method")
             If m_Engine Is Nothing Then
-                m_Engine = New Engine(Sub(options)
-                                          If Timeout > 0 Then options.TimeoutInterval(TimeSpan.FromMilliseconds(Timeout))
-                                      End Sub)
+                m_Engine = New Engine(Sub(options) options.Constraint(New TimeoutConstraint(Me)))
             End If
             Return m_Engine
         End Function
+
+        ''' <summary>
+        ''' Stops a script that runs longer than the Timeout in force when it starts.
+        ''' </summary>
+        Private Class TimeoutConstraint
+            Inherits Constraint
+            Private ReadOnly m_Control As ScriptControlClass
+            Private m_Deadline As Date
+
+            Public Sub New(ByVal control As ScriptControlClass)
+                m_Control = control
+            End Sub
+
+            Public Overrides Sub Reset()
+                m_Deadline = If(m_Control.Timeout > 0, Date.UtcNow.AddMilliseconds(m_Control.Timeout), Date.MaxValue)
+            End Sub
+
+            Public Overrides Sub Check()
+                If Date.UtcNow > m_Deadline Then Throw New TimeoutException()
+            End Sub
+        End Class
 
         ''' <summary>
         ''' Runs script work; a script error fills Error, raises the Error (or Timeout) event and
@@ -166,7 +185,11 @@ Namespace MSScriptControl
                 m_Error.Text = text
                 m_Error.Description = ex.Message
                 m_Error.Source = "Microsoft JScript"
-                Select Case ex.GetType().Name
+                Dim kind As String = ex.GetType().Name
+                ' Jint reports a parse error as a JavaScriptException whose error is a SyntaxError.
+                Dim jsError = TryCast(TryCast(ex, Runtime.JavaScriptException)?.Error, Native.Object.ObjectInstance)
+                If jsError IsNot Nothing AndAlso jsError.Get("name").ToString() = "SyntaxError" Then kind = "SyntaxErrorException"
+                Select Case kind
                     Case "TimeoutException"
                         m_Error.Number = -2147467260
                         RaiseEvent ScriptTimeout()

@@ -114,6 +114,8 @@ Public Class DataTests
             Click(data, "btnMoveNext")
             Assert.Equal("Bob", txtName.Text)
             Assert.Equal("Annie", Query(file, "SELECT name FROM people WHERE id = 1"))
+            data.Recordset.Edit()
+            Assert.Equal(CInt(DAO.EditModeEnum.dbEditInProgress), data.EditMode)
             Click(data, "btnMoveNext")
             Assert.Equal("Bob", txtName.Text)
         End Using
@@ -133,6 +135,8 @@ Public Class DataTests
             Assert.Equal("30", txtAge.Text)
             Click(rdc, "btnMoveLast")
             Assert.Equal("40", txtAge.Text)
+            rdc.Resultset.Edit()
+            Assert.Equal(1, rdc.EditMode)
             txtAge.Text = "41"
             Click(rdc, "btnMoveFirst")
             Assert.Equal("30", txtAge.Text)
@@ -195,6 +199,42 @@ Public Class DataTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DataFormatsSpeakVB6AndBadTextRaisesTheErrorEvent()
+        Dim file As String = NewDatabase()
+        Query(file, "ALTER TABLE people ADD COLUMN born DATETIME")
+        Query(file, "UPDATE people SET born = '2020-01-15 00:00:00'")
+        Using frm As VB6Form = NewForm()
+            Dim adodc As VB6Adodc = AddAdodc(frm, file, "SELECT * FROM people ORDER BY id")
+            Dim txtBorn As VB6TextBox = AddBoundTextBox(frm, adodc, "born")
+            txtBorn.DataFormat.Type = VB6StdDataFormat.FormatType.fmtCustom
+            txtBorn.DataFormat.Format = "dd mmm yyyy"
+            Dim txtAge As VB6TextBox = AddBoundTextBox(frm, adodc, "age")
+            txtAge.DataFormat.Type = VB6StdDataFormat.FormatType.fmtCustom
+            txtAge.DataFormat.Format = "Currency"
+            Dim errors As New List(Of Integer)
+            AddHandler adodc.Error, Sub(number As Integer, ByRef description As String, scode As Integer, source As String, helpFile As String, helpContext As Integer, ByRef cancelDisplay As Boolean)
+                                        errors.Add(number)
+                                        cancelDisplay = True
+                                    End Sub
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                adodc.Refresh()
+                Assert.Equal("15 Jan 2020", txtBorn.Text)
+                Assert.Equal("$30.00", txtAge.Text)
+                txtAge.Text = "$2,600.00"
+                adodc.Recordset.MoveNext()
+                Assert.Equal(2600L, Query(file, "SELECT age FROM people WHERE id = 1"))
+                txtAge.Text = "abc"
+                adodc.Recordset.MovePrevious()
+                Assert.Equal({13}, errors)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+        End Using
+    End Sub
+
     Public Class PeopleEnvironment
         Inherits VB6DataEnvironment
 
@@ -219,6 +259,13 @@ Public Class DataTests
         Assert.Equal("Bob", rs.Fields("name").Value)
         env.OlderThan(20)
         Assert.Equal(2, rs.RecordCount)
+        ' A text box binds to the command's recordset by the command's name.
+        Using frm As VB6Form = NewForm()
+            Dim txt As New VB6TextBox() With {.DataField = "name", .DataMember = "OlderThan"}
+            frm.Controls.Add(txt)
+            txt.DataSource = env
+            Assert.Equal("Ann", txt.Text)
+        End Using
     End Sub
 
 End Class

@@ -80,6 +80,15 @@ Public Class ExternalTests
         Assert.Equal(5022, LanguageTests.ErrorNumber(Sub() sc.Eval("missing()")))
         Assert.Equal(1, errors)
         Assert.Equal(5022, sc.Error.Number)
+        Assert.Equal(1002, LanguageTests.ErrorNumber(Sub() sc.AddCode("function (")))
+        ' A Timeout set after a script has run holds for the next one.
+        Dim timeouts As Integer = 0
+        AddHandler sc.TimeoutEvent6, Sub() timeouts += 1
+        sc.Timeout = 200
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Assert.Equal(-2147467260, LanguageTests.ErrorNumber(Sub() sc.ExecuteStatement("while (true) {}")))
+        Assert.True(watch.ElapsedMilliseconds < 5000)
+        Assert.Equal(1, timeouts)
         sc.Language = "VBScript"
         sc.Reset()
         Assert.Equal(438, LanguageTests.ErrorNumber(Sub() sc.Eval("1 + 1")))
@@ -123,7 +132,7 @@ Public Class ExternalTests
         Dim context As VB6ObjectContext = CType(VB6MtsMethods.GetObjectContext(), VB6ObjectContext)
         context.SetComplete()
         Assert.False(context.IsInTransaction())
-        Assert.False(context.IsCallerInRole("Managers"))
+        Assert.True(context.IsCallerInRole("Managers"))
         Assert.Equal(Guid.Empty.ToString(), context.ContextInfo.GetTransactionId())
         Assert.Contains(Environment.UserName, context.Security.GetDirectCallerName())
     End Sub

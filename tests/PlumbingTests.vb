@@ -63,4 +63,21 @@ Public Class PlumbingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ControlExtenderRaisesObjectEventForTheControlsEvents()
+        Dim txt As New VB6TextBox()
+        Dim extender As New VB6VBControlExtender(txt)
+        Dim names As New List(Of String)
+        AddHandler extender.ObjectEvent, Sub(ByRef info As VB6EventInfo)
+                                             names.Add(info.Name)
+                                             If info.Name = "KeyPress" Then info.EventParameters("KeyAscii").Value = 66
+                                         End Sub
+        Dim e As New KeyPressEventArgs("a"c)
+        VB6Utils.DispatchKeyPressEvent(txt, e)
+        Assert.Equal("B"c, e.KeyChar)
+        VB6Utils.DispatchKeyEvent(txt, "KeyDown", Keys.A)
+        VB6Utils.DispatchMouseEvent(txt, New MouseEventArgs(MouseButtons.Left, 1, 2, 3, 0), "MouseDown")
+        Assert.Equal({"KeyPress", "KeyDown", "MouseDown"}, names)
+    End Sub
+
 End Class

@@ -11,14 +11,31 @@ Namespace Events
 
         Public Overrides Sub Dispatch(ByVal handler As [Delegate], ByVal index As Short, ByVal ParamArray args() As Object)
             If index < 0 Then
-                handler.DynamicInvoke(args)
+                Invoke(handler, args)
             Else
                 Dim arrayArgs(args.Length) As Object
                 arrayArgs(0) = index
                 args.CopyTo(arrayArgs, 1)
-                handler.DynamicInvoke(arrayArgs)
+                Invoke(handler, arrayArgs)
                 Array.Copy(arrayArgs, 1, args, 0, args.Length)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Invokes each handler late-bound. One closed over its first argument, as a compiled
+        ''' handler is, goes through its method, since Mono's DynamicInvoke gives its ByRef values
+        ''' no way back.
+        ''' </summary>
+        Private Shared Sub Invoke(ByVal handler As [Delegate], ByVal args() As Object)
+            For Each d As [Delegate] In handler.GetInvocationList()
+                If d.Method.IsStatic AndAlso d.Target IsNot Nothing Then
+                    Dim closedArgs() As Object = New Object() {d.Target}.Concat(args).ToArray()
+                    d.Method.Invoke(Nothing, closedArgs)
+                    Array.Copy(closedArgs, 1, args, 0, args.Length)
+                Else
+                    d.DynamicInvoke(args)
+                End If
+            Next
         End Sub
 
         Public Sub EventHandler()

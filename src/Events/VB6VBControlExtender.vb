@@ -15,11 +15,13 @@ Namespace Events
         Public Sub New(ByVal obj As Object)
             m_Object = obj
             For Each ev As EventInfo In obj.GetType().GetEvents()
-                ' Events whose dispatcher has no EventHandler of their shape stay unhooked.
+                ' An event whose dispatcher has no EventHandler of its shape gets a handler of its
+                ' own; .NET's events (sender, e) stay unhooked.
                 Dim dispatcher As VB6EventDispatcherBase = VB6Utils.CreateEventDispatcher(ev.EventHandlerType)
                 Dim handler As [Delegate] = [Delegate].CreateDelegate(ev.EventHandlerType, dispatcher, "EventHandler", False, False)
-                If handler Is Nothing Then Continue For
                 dispatcher.Interceptor = New EventInterceptor(Me, ev)
+                If handler Is Nothing Then handler = dispatcher.Interceptor.CreateHandler()
+                If handler Is Nothing Then Continue For
                 ev.AddEventHandler(obj, handler)
             Next
         End Sub
@@ -48,6 +50,24 @@ Namespace Events
                 m_Extender = extender
                 m_Event = ev
             End Sub
+
+            ''' <summary>
+            ''' A handler of the event's own type that hands its parameters to DispatchEvent and
+            ''' writes the ByRef ones back; Nothing for a .NET event (sender, e).
+            ''' </summary>
+            Friend Function CreateHandler() As [Delegate]
+                Dim pars() As ParameterInfo = m_Event.EventHandlerType.GetMethod("Invoke").GetParameters()
+                If pars.Length = 2 AndAlso GetType(EventArgs).IsAssignableFrom(pars(1).ParameterType) Then Return Nothing
+                Dim params = pars.Select(Function(p) Expressions.Expression.Parameter(p.ParameterType, p.Name)).ToArray()
+                Dim args = Expressions.Expression.Variable(GetType(Object()), "args")
+                Dim body As New List(Of Expressions.Expression) From {
+                    Expressions.Expression.Assign(args, Expressions.Expression.NewArrayInit(GetType(Object), params.Select(Function(p) Expressions.Expression.Convert(p, GetType(Object))))),
+                    Expressions.Expression.Call(Expressions.Expression.Constant(Me), "DispatchEvent", Nothing, args)}
+                For i As Integer = 0 To params.Length - 1
+                    If params(i).IsByRef Then body.Add(Expressions.Expression.Assign(params(i), Expressions.Expression.Convert(Expressions.Expression.Call(GetType(CompilerServices.Conversions), "ChangeType", Nothing, Expressions.Expression.ArrayIndex(args, Expressions.Expression.Constant(i)), Expressions.Expression.Constant(params(i).Type)), params(i).Type)))
+                Next
+                Return Expressions.Expression.Lambda(m_Event.EventHandlerType, Expressions.Expression.Block({args}, body), params).Compile()
+            End Function
 
             ''' <summary>
             ''' Raises ObjectEvent; the values a handler sets on the parameters are written back into args.
