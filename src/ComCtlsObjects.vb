@@ -47,8 +47,19 @@ Public Class VB6Buttons
          item.TextImageRelation = TextImageRelation.ImageBeforeText
          item.TextAlign = ContentAlignment.MiddleRight
       End If
-      ' ButtonWidth is held in the toolbar's units and converted to pixels for the strip item.
-      item.Width = VB6Utils.ToPixelX(ParentControl, ParentControl.ButtonWidth, True)
+      ' ButtonWidth and ButtonHeight are held in the toolbar's units and converted to pixels for
+      ' the strip item; 0, their default, fits the item to its picture and caption.
+      Dim textSize As Size = TextRenderer.MeasureText(item.Text, item.Font)
+      Dim imageSize As Size = If(item.Image Is Nothing, Size.Empty, item.Image.Size)
+      Dim fit As Size = New Size(8, 6) + If(item.TextImageRelation = TextImageRelation.ImageAboveText, New Size(Math.Max(textSize.Width, imageSize.Width), textSize.Height + imageSize.Height), New Size(textSize.Width + imageSize.Width, Math.Max(textSize.Height, imageSize.Height)))
+      item.Width = If(ParentControl.ButtonWidth > 0, VB6Utils.ToPixelX(ParentControl, ParentControl.ButtonWidth, True), fit.Width)
+      item.Height = If(ParentControl.ButtonHeight > 0, VB6Utils.ToPixelY(ParentControl, ParentControl.ButtonHeight, True), fit.Height)
+      ' The toolbar grows to its tallest button.
+      Dim strip As ToolStrip = ParentControl.ToolStrip
+      If strip.DisplayRectangle.Height < item.Height Then
+         strip.AutoSize = False
+         strip.Height += item.Height - strip.DisplayRectangle.Height
+      End If
       ' ItemList and ItemTable must stay in step. ItemTable is keyed by the tool strip item, which
       ' maps a strip item back to its wrapper.
       ItemList.Add(button)

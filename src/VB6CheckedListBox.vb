@@ -373,13 +373,13 @@ Public Class VB6CheckedListBox
       Try
          IgnoreChangeEvent = True
          If index < 0 Then
-            ' Only appends update NewIndex. An insert at a given position leaves it naming the
-            ' item added by the previous append.
+            ' NewIndex names every added item.
             m_NewIndex = CShort(MyBase.Items.Add(lbi))
          Else
             ' Insert accepts positions 0 to ListCount. A larger index makes the collection
             ' throw, and the Finally block still resets IgnoreChangeEvent.
             MyBase.Items.Insert(index, lbi)
+            m_NewIndex = index
          End If
       Finally
          IgnoreChangeEvent = False

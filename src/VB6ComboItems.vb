@@ -33,8 +33,9 @@ Public Class VB6ComboItems
         If key IsNot Nothing Then
             item.Key = key
         End If
-        item.Image = image
+        ' SelImage first: with none given, the Image setter gives it the image.
         item.SelImage = selImage
+        item.Image = image
         item.Indentation = indentation
 
         ' -1 appends; any other value is one-based and is shifted by BaseIndex, so index 1

@@ -317,4 +317,11 @@ Public Class VB6DataObjectFiles
         End Get
     End Property
 
+    ''' <summary>
+    ''' Removes the file at a one-based VB6 index.
+    ''' </summary>
+    Public Overloads Sub Remove(ByVal index As Integer)
+        MyBase.RemoveAt(index - 1)
+    End Sub
+
 End Class

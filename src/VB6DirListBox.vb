@@ -272,9 +272,9 @@ Partial Public Class VB6DirListBox
         Get
             Dim node As TreeNode = Nothing
             If NodeIndices.TryGetValue(index, node) Then
-                ' FullPath joins node texts with "\". The root text already ends in one, so
-                ' "C:\" + "\" + "A" gives "C:\\A", and this collapses it back to "C:\A".
-                Return node.FullPath.Replace("\\", "\")
+                ' FullPath joins node texts with the separator. The root text already ends in one,
+                ' so "C:\" + "\" + "A" gives "C:\\A", and this collapses it back to "C:\A".
+                Return node.FullPath.Replace(PathSeparator & PathSeparator, PathSeparator)
             End If
             Return ""
         End Get

@@ -18,7 +18,8 @@ Public Class VB6DriveListBox
   ''' </summary>
   Private Class DriveItem
     ''' <summary>
-    ''' Lower-case two-character drive name, such as "c:". The Drive setter matches against it.
+    ''' Lower-case drive name, such as "c:", or a mount point such as "/". The Drive setter
+    ''' matches against it.
     ''' </summary>
     Public Name As String
     ''' <summary>
@@ -294,19 +295,15 @@ Public Class VB6DriveListBox
       If String.IsNullOrEmpty(Value) Then Value = Path.GetDirectoryName(Assembly.GetCallingAssembly.Location)
 
       Value = Value.ToLower
-      ' Only the first two characters are compared, so "C:\Apps" becomes "c:", which is the form
-      ' stored in DriveItem.Name. When nothing matches, the current selection is kept.
-      If Value.Length > 2 Then Value = Value.Substring(0, 2)
-
+      ' A path selects the drive whose name it starts with, so "C:\Apps" selects "c:", and "/tmp/a"
+      ' the longest mount point it starts with. When nothing matches, the current selection is kept.
+      Dim best As Integer = -1
       For i As Integer = 0 To Me.DriveItemList.Count - 1
-        If Me.DriveItemList(i).Name = Value Then
-          ' Changing the selection raises SelectedIndexChanged, so setting Drive in code also
-          ' fires the Change event.
-          Me.SelectedIndex = i
-          ' Do not try to find another drive with same name
-          Exit For
-        End If
+        If Value.StartsWith(Me.DriveItemList(i).Name) AndAlso (best < 0 OrElse Me.DriveItemList(i).Name.Length > Me.DriveItemList(best).Name.Length) Then best = i
       Next
+      ' Changing the selection raises SelectedIndexChanged, so setting Drive in code also
+      ' fires the Change event.
+      If best >= 0 Then Me.SelectedIndex = best
 
     End Set
   End Property

@@ -198,12 +198,19 @@ Public Class VB6HScrollBar : Inherits HScrollBar
     Protected Overrides Sub OnScroll(e As ScrollEventArgs)
         MyBase.OnScroll(e)
 
-        ' The flag must be set before Value is assigned, because that assignment reaches
-        ' OnValueChanged, which checks the flag.
-        isScrolling = True
-        Me.Value = CShort(e.NewValue)
-        VB6EventDispatcher.Raise(Me, "Scroll")
-        isScrolling = False
+        ' Dragging the thumb raises Scroll; the value that an arrow, the track or the thumb's
+        ' release sets afterwards raises Change.
+        If e.Type = ScrollEventType.ThumbTrack Then
+            ' The flag must be set before Value is assigned, because that assignment reaches
+            ' OnValueChanged, which checks the flag.
+            isScrolling = True
+            Me.Value = CShort(e.NewValue)
+            VB6EventDispatcher.Raise(Me, "Scroll")
+            isScrolling = False
+        ElseIf e.Type = ScrollEventType.ThumbPosition AndAlso Me.Value = e.NewValue Then
+            ' Released where dragging left it, the value doesn't change again.
+            VB6EventDispatcher.Raise(Me, "Change")
+        End If
     End Sub
 #End Region
 

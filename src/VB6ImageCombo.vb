@@ -111,6 +111,55 @@ Public Class VB6ImageCombo
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The position and size in the container's units, as designer code sets them.
+    ''' </summary>
+    Public Shadows Property Left As Single
+        Get
+            Return VB6Utils.FromPixelX(Me, MyBase.Left, False)
+        End Get
+        Set(ByVal value As Single)
+            MyBase.Left = VB6Utils.ToPixelX(Me, value, False)
+        End Set
+    End Property
+
+    Public Shadows Property Top As Single
+        Get
+            Return VB6Utils.FromPixelY(Me, MyBase.Top, False, False)
+        End Get
+        Set(ByVal value As Single)
+            MyBase.Top = VB6Utils.ToPixelY(Me, value, False, False)
+        End Set
+    End Property
+
+    Public Shadows Property Width As Single
+        Get
+            Return VB6Utils.FromPixelX(Me, MyBase.Width, True)
+        End Get
+        Set(ByVal value As Single)
+            MyBase.Width = VB6Utils.ToPixelX(Me, value, True)
+        End Set
+    End Property
+
+    Public Shadows Property Height As Single
+        Get
+            Return VB6Utils.FromPixelY(Me, MyBase.Height, True, False)
+        End Get
+        Set(ByVal value As Single)
+            MyBase.Height = VB6Utils.ToPixelY(Me, value, True, False)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Moves the control; an omitted argument (Single.MinValue) keeps its value.
+    ''' </summary>
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+        Me.Left = left
+        If top <> Single.MinValue Then Me.Top = top
+        If width <> Single.MinValue Then Me.Width = width
+        If height <> Single.MinValue Then Me.Height = height
+    End Sub
+
     Public Event Change As VB6EventHandler
     Public Shadows Event Click As VB6EventHandler
     Public Event Dropdown As VB6EventHandler

@@ -315,12 +315,12 @@ Public Class VB6ListBox
     Try
       IgnoreChangeEvent = True
       If index < 0 Then
-        ' NewIndex changes only when appending. An insert at an explicit index leaves it at the
-        ' previous append position. Items.Add returns an Integer that is narrowed to Int16, so
-        ' appending past index 32767 throws an OverflowException.
+        ' NewIndex names every added item. Items.Add returns an Integer that is narrowed to Int16,
+        ' so appending past index 32767 throws an OverflowException.
         m_NewIndex = Items.Add(lbItem)
       Else
         Items.Insert(index, lbItem)
+        m_NewIndex = index
       End If
     Finally
       IgnoreChangeEvent = False

@@ -127,6 +127,21 @@ Public Class VB6ListView
         End Set
     End Property
 
+    ''' <summary>
+    ''' The first item from index on whose text, one of its subitems or its tag is sz, or starts
+    ''' with it for lvwPartial, without regard to case; Nothing where none is.
+    ''' </summary>
+    Public Function FindItem(ByVal sz As String, Optional ByVal where As MSComctlLib.ListFindItemWhereConstants = MSComctlLib.ListFindItemWhereConstants.lvwText, Optional ByVal index As Integer = 1, Optional ByVal fPartial As MSComctlLib.ListFindItemHowConstants = MSComctlLib.ListFindItemHowConstants.lvwWhole) As VB6ListItem
+        For i As Integer = index To ListItems.Count
+            Dim item As VB6ListItem = ListItems(i)
+            Dim texts As IEnumerable(Of String) = {item.Text}
+            If where = MSComctlLib.ListFindItemWhereConstants.lvwSubItem Then texts = item.Object.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(s) s.Text)
+            If where = MSComctlLib.ListFindItemWhereConstants.lvwTag Then texts = {CStr(item.Tag)}
+            If texts.Any(Function(t) If(fPartial = MSComctlLib.ListFindItemHowConstants.lvwPartial, t.StartsWith(sz, StringComparison.OrdinalIgnoreCase), String.Equals(t, sz, StringComparison.OrdinalIgnoreCase))) Then Return item
+        Next
+        Return Nothing
+    End Function
+
     <DefaultValue(False)>
     Public Property MultiSelect As Boolean
         Get

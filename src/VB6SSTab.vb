@@ -184,6 +184,7 @@ Public Class VB6SSTab
             Return CShort(SelectedIndex)
         End Get
         Set(ByVal value As Short)
+            If value < 0 OrElse value >= TabPages.Count Then VB6Errors.InvalidPropertyValue(Nothing)
             SelectedIndex = value
         End Set
     End Property

@@ -75,11 +75,10 @@ Public Class VB6Slider
     ''' </summary>
     Public Event Change As VB6EventHandler
 
-    Protected Overrides Sub OnValueChanged(ByVal e As System.EventArgs)
-        MyBase.OnValueChanged(e)
-        ' The base call comes first, so ValueChanged handlers run before Change. Change also
-        ' fires for changes made in code, including the clamping in SetMinMax, and not only
-        ' for user scrolling.
+    Private Sub Slider_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ValueChanged
+        ' Raised from the ValueChanged event, which Mono's TrackBar raises without calling
+        ' OnValueChanged. Change also fires for changes made in code, including the clamping in
+        ' SetMinMax, and not only for user scrolling.
         VB6EventDispatcher.Raise(Me, "Change")
     End Sub
 

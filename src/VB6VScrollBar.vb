@@ -262,15 +262,22 @@ Public Class VB6VScrollBar
    ''' </remarks>
    Protected Overrides Sub OnScroll(ByVal e As Ctls.ScrollEventArgs)
       MyBase.OnScroll(e)
-      ' While this flag is set, the ValueChanged raised by the next line does not raise Change, so
-      ' this value change raises Scroll and not Change.
-      isScrolling = True
-      Value = e.NewValue
-      ' Work-around VB6 ValueChanged event break to match expected VB6 behavior.
-      VB6EventDispatcher.Raise(Me, "Scroll")
-      ' The flag is cleared only after the Scroll handlers return, so value changes those handlers
-      ' make also skip Change.
-      isScrolling = False
+      ' Dragging the thumb raises Scroll; the value that an arrow, the track or the thumb's
+      ' release sets afterwards raises Change.
+      If e.Type = Ctls.ScrollEventType.ThumbTrack Then
+         ' While this flag is set, the ValueChanged raised by the next line does not raise Change, so
+         ' this value change raises Scroll and not Change.
+         isScrolling = True
+         Value = e.NewValue
+         ' Work-around VB6 ValueChanged event break to match expected VB6 behavior.
+         VB6EventDispatcher.Raise(Me, "Scroll")
+         ' The flag is cleared only after the Scroll handlers return, so value changes those handlers
+         ' make also skip Change.
+         isScrolling = False
+      ElseIf e.Type = Ctls.ScrollEventType.ThumbPosition AndAlso Value = e.NewValue Then
+         ' Released where dragging left it, the value doesn't change again.
+         VB6EventDispatcher.Raise(Me, "Change")
+      End If
    End Sub
 
    ''' <summary>

@@ -255,12 +255,12 @@ Public Class VB6WLCombo
             IgnoreChangeEvent = True
             ' index = -1 = append
             If index < 0 Then
-                ' Items.Add returns the new position. Only this append path stores it in
-                ' m_NewIndex.
+                ' Items.Add returns the new position; NewIndex names every added item.
                 m_NewIndex = CShort(Items.Add(lbi))
             Else
                 ' An index greater than the item count makes Insert throw.
                 Items.Insert(index, lbi)
+                m_NewIndex = index
             End If
         Finally
             IgnoreChangeEvent = False

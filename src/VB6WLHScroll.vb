@@ -35,9 +35,9 @@ Public Class VB6WLHScroll : Inherits HScrollBar : Implements IVB6Control
 #Region "Control's initialization and terminations"
 
     Public Sub New()
-        ' With IgnoreLargeChange True by default, this only stores the value and leaves the
-        ' base step untouched.
-        LargeChange = 1
+        ' With IgnoreLargeChange True by default, the base step is 1, so Maximum stays reachable
+        ' and a click on the track moves the box.
+        MyBase.LargeChange = 1
         ' This goes through SetMinMax, so the inversion flag is computed and Value is clamped.
         ' With Min still 0 the range becomes 0 to 32767, the largest Max a Short can hold.
         Max = 32767

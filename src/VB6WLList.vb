@@ -374,11 +374,11 @@ Public Class VB6WLList
         Try
             IgnoreChangeEvent = True
             If index < 0 Then
-                ' NewIndex changes only when an item is appended. Inserting at a given
-                ' position leaves it at its previous value.
+                ' NewIndex names every added item.
                 m_NewIndex = CShort(Items.Add(objListBoxItem))
             Else
                 Items.Insert(index, objListBoxItem)
+                m_NewIndex = index
             End If
         Finally
             IgnoreChangeEvent = False

@@ -316,10 +316,19 @@ Public Class VB6WLOption
 
   Private Sub SetCheckedState()
     ' Does nothing when this option is already checked or has no parent yet. Otherwise every
-    ' other checked option with the same Group under the same parent is cleared, and this one
+    ' other checked option with the same Group in the same container is cleared, and this one
     ' becomes checked.
     If Not Me.Checked AndAlso Not MyBase.Parent Is Nothing Then
-      For Each ctl As WinNative.Control In VB6Utils.GetControlParent(Me).Controls6
+      UncheckGroup()
+      Me.Checked = True
+    End If
+  End Sub
+
+  ''' <summary>
+  ''' Clears every other checked option with the same Group in the same container.
+  ''' </summary>
+  Private Sub UncheckGroup()
+      For Each ctl As WinNative.Control In MyBase.Parent.Controls
         If Not ctl Is Me AndAlso TypeOf ctl Is VB6WLOption Then
           Dim def As VB6WLOption = DirectCast(ctl, VB6WLOption)
           If (def.Group = Me.Group) AndAlso def.Checked Then
@@ -327,8 +336,6 @@ Public Class VB6WLOption
           End If
         End If
       Next
-      Me.Checked = True
-    End If
   End Sub
 
   ' DataBindings
@@ -590,6 +597,8 @@ Public Class VB6WLOption
   Public Shadows Event Click As Events.VB6EventHandler
   Protected Overrides Sub OnCheckedChanged(ByVal e As System.EventArgs)
     MyBase.OnCheckedChanged(e)
+    ' Only one option of a group is checked, whether a click or the code checks it.
+    If Me.Checked AndAlso MyBase.Parent IsNot Nothing Then UncheckGroup()
     ' While ResetValue runs, both the image refresh and Click are skipped, though CheckedChanged
     ' subscribers of the base control are still notified above.
     If Me.IgnoreClickEvents Then Return

@@ -38,9 +38,21 @@ Public Class VB6WindowSubclasser
     ''' </summary>
     ''' <param name="m">A Windows Message object</param>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        ' Pass the message to the callback
-        m.Result = New IntPtr(ProcessMessage(m.HWnd.ToInt32(), m.Msg, m.WParam.ToInt32, m.LParam.ToInt32()))
+        Dim outer As Message = CurrentMessage
+        CurrentMessage = m
+        Try
+            ' Pass the message to the callback
+            m.Result = New IntPtr(ProcessMessage(m.HWnd.ToInt32(), m.Msg, m.WParam.ToInt32, m.LParam.ToInt32()))
+        Finally
+            CurrentMessage = outer
+        End Try
     End Sub
+
+    ''' <summary>
+    ''' The message WndProc is handling: CallWindowProc passes it on with its full values, which
+    ''' the callback's Integer arguments cut to 32 bits on a 64-bit machine.
+    ''' </summary>
+    Private CurrentMessage As Message
 
     ''' <summary>
     ''' Call the Win32 utility to answer Windows message.
@@ -56,6 +68,7 @@ Public Class VB6WindowSubclasser
             Message.Create(
                 New IntPtr(hWnd), msg, New IntPtr(wParam), New IntPtr(lParam)
             )
+        If CurrentMessage.Msg = msg AndAlso CurrentMessage.HWnd.ToInt32() = hWnd AndAlso CurrentMessage.WParam.ToInt32() = wParam AndAlso CurrentMessage.LParam.ToInt32() = lParam Then m = CurrentMessage
 
         ' DefWndProc calls the window procedure that was in place before subclassing and bypasses
         ' WndProc, so the callback is not re-entered.

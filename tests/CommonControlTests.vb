@@ -63,6 +63,9 @@ Public Class CommonControlTests
             AddHandler lv.ItemClick, Sub(item As VB6ListItem) clicked.Add(item.Key)
             lv.ListView.Items(0).Selected = True
             Assert.Equal({"bob"}, clicked.ToArray())
+            Assert.Same(ann, lv.FindItem("an", MSComctlLib.ListFindItemWhereConstants.lvwText, , MSComctlLib.ListFindItemHowConstants.lvwPartial))
+            Assert.Same(ann, lv.FindItem("30", MSComctlLib.ListFindItemWhereConstants.lvwSubItem))
+            Assert.Null(lv.FindItem("Bob", , 2))
             Assert.Equal(35600, LanguageTests.ErrorNumber(Sub() lv.ListItems.Remove(5)))
             lv.ListItems.Remove("bob")
             Assert.Equal(1S, ann.Index)
@@ -93,8 +96,24 @@ Public Class CommonControlTests
             Dim bar As New VB6Toolbar()
             frm.Controls.Add(bar)
             bar.EndInit()
-            Dim open As VB6Button = bar.Buttons.Add(, "open", "Open")
-            Dim bold As VB6Button = bar.Buttons.Add(, "bold", "Bold", MSComctlLib.ButtonStyleConstants.tbrCheck)
+            Dim images As New VB6ImageList()
+            images.ListImages.Add(, "red", Square(Color.Red))
+            images.ListImages.Add(, "blue", Square(Color.Blue))
+            bar.ImageList = images
+            Dim open As VB6Button = bar.Buttons.Add(, "open", "Open", , "red")
+            Dim bold As VB6Button = bar.Buttons.Add(, "bold", "Bold", MSComctlLib.ButtonStyleConstants.tbrCheck, 2)
+            ' The buttons show their pictures.
+            Using shot As New Bitmap(bar.ToolStrip.Width, bar.ToolStrip.Height)
+                bar.ToolStrip.DrawToBitmap(shot, New Rectangle(Point.Empty, shot.Size))
+                Dim colours As New HashSet(Of Integer)
+                For x As Integer = 0 To shot.Width - 1
+                    For y As Integer = 0 To shot.Height - 1
+                        colours.Add(shot.GetPixel(x, y).ToArgb())
+                    Next
+                Next
+                Assert.Contains(Color.Red.ToArgb(), colours)
+                Assert.Contains(Color.Blue.ToArgb(), colours)
+            End Using
             Dim clicked As New List(Of String)
             AddHandler bar.ButtonClick, Sub(b As VB6Button) clicked.Add(b.Key)
             open.Object.PerformClick()
@@ -148,6 +167,7 @@ Public Class CommonControlTests
             ss.Tab = 1
             Assert.Equal(10, onSecond.Left)
             Assert.True(onFirst.Left < -1000)
+            Assert.Equal(380, LanguageTests.ErrorNumber(Sub() ss.Tab = 7))
             Assert.Equal({0S}, previous.ToArray())
         End Using
     End Sub
@@ -164,6 +184,18 @@ Public Class CommonControlTests
             Assert.Equal(7, slider.Value)
             slider.Max = 5
             Assert.Equal(5, slider.Value)
+            ' Keys move the slider: Scroll, then Change, each time.
+            Dim events As New List(Of String)
+            AddHandler slider.Scroll, Sub() events.Add("Scroll")
+            AddHandler slider.Change, Sub() events.Add("Change")
+            slider.Value = 0
+            events.Clear()
+            For Each key As Keys In {Keys.Right, Keys.Right, Keys.Up}
+                ControlTests.SendMessage(slider, &H100, New IntPtr(key), IntPtr.Zero)
+            Next
+            Assert.Equal(1, slider.Value)
+            Assert.Equal(3, events.Where(Function(n) n = "Change").Count())
+            Assert.Equal(3, events.Where(Function(n) n = "Scroll").Count())
             progress.Max = 200
             progress.Value = 50
             Assert.Equal(50.0F, progress.Value)
@@ -200,8 +232,14 @@ Public Class CommonControlTests
             Assert.Equal(#3/15/2024#, CDate(picker.Value))
             Assert.True(changes > 0)
 
-            combo.ComboItems.Add(, "a", "Apple")
+            Dim images As New VB6ImageList()
+            images.ListImages.Add(, "red", Square(Color.Red))
+            combo.ImageList = images
+            Assert.Equal("red", combo.ComboItems.Add(, "a", "Apple", "red").SelImage)
             combo.ComboItems.Add(, "b", "Berry")
+            combo.Move(120, 240, 1500)
+            Assert.Equal(New Point(8, 16), combo.Location)
+            Assert.Equal(1500.0F, combo.Width)
             combo.SelectedItem = combo.ComboItems("b")
             Assert.Equal("Berry", combo.Text)
             Assert.Equal(2S, combo.SelectedItem.Index)

@@ -60,6 +60,7 @@ Public Class ControlTests
             frm.Controls.Add(lst)
             lst.AddItem("b")
             lst.AddItem("a", 0)
+            Assert.Equal(0S, lst.NewIndex)
             lst.ItemData(1) = 42
             Assert.Equal(2, lst.ListCount)
             Assert.Equal("a", lst.List(0))
@@ -86,7 +87,32 @@ Public Class ControlTests
             Assert.Equal(15S, bar.Value)
             Assert.Equal(1, changes)
             Assert.NotEqual(0, LanguageTests.ErrorNumber(Sub() bar.Value = 25))
+            ' A click on an arrow or on the track changes the value: Change, not Scroll.
+            Dim scrolls As Integer = 0
+            AddHandler bar.Scroll, Sub() scrolls += 1
+            CType(bar, Control).Size = New Size(200, 17)
+            ClickAt(bar, 195, 8)
+            Assert.Equal(16S, bar.Value)
+            ClickAt(bar, 30, 8)
+            Assert.True(bar.Value < 16S)
+            Assert.Equal(3, changes)
+            Assert.Equal(0, scrolls)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Presses and releases the left mouse button at a point of a control, as a user's click.
+    ''' </summary>
+    Friend Shared Sub ClickAt(ByVal ctrl As Control, ByVal x As Integer, ByVal y As Integer)
+        Dim lParam As New IntPtr((y << 16) Or x)
+        SendMessage(ctrl, &H201, New IntPtr(1), lParam)
+        SendMessage(ctrl, &H202, IntPtr.Zero, lParam)
+        Application.DoEvents()
+    End Sub
+
+    Friend Shared Sub SendMessage(ByVal ctrl As Control, ByVal msg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr)
+        Dim m As Message = Message.Create(ctrl.Handle, msg, wParam, lParam)
+        GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, {m})
     End Sub
 
     <Fact>
@@ -127,7 +153,12 @@ Public Class ControlTests
             Dim fileList As New VB6FileListBox()
             frm.Controls.AddRange(New Control() {driveList, dirList, fileList})
             Assert.True(driveList.ListCount > 0)
+            ' A path selects the drive (here the mount point) that it starts with.
+            driveList.Drive = folder
+            Assert.NotEqual("", driveList.Drive)
+            Assert.StartsWith(driveList.Drive.Split(" "c)(0), folder.ToLower())
             dirList.Path = folder
+            Assert.Equal(folder, dirList.List(-1))
             Assert.Equal(1, dirList.ListCount)
             Assert.True(dirList.List(0).EndsWith("inner"))
             Assert.True(Directory.Exists(dirList.List(0)))
@@ -165,6 +196,8 @@ Public Class ControlTests
             wlCombo.AddItem("two")
             wlCombo.ListIndex = 1
             Assert.Equal("two", wlCombo.Text)
+            wlCombo.AddItem("zero", 0)
+            Assert.Equal(0S, wlCombo.NewIndex)
 
             wlList.AddItem("x")
             wlList.AddItem("y")
@@ -178,13 +211,24 @@ Public Class ControlTests
             wlCommand.Value = True
             Assert.Equal(1, clicks)
 
+            ' Options of one group exclude each other, set in code or clicked.
+            opt1.Value = True
             opt2.Value = True
-            Assert.True(opt2.Value)
+            Assert.False(opt1.Value)
+            ClickAt(opt1, 5, 5)
+            Assert.True(opt1.Value)
+            Assert.False(opt2.Value)
 
             wlScroll.Min = 0
             wlScroll.Max = 20
             wlScroll.Value = 12
             Assert.Equal(12S, CShort(wlScroll.Value))
+            ' A click on the track moves the box.
+            wlScroll.Max = 10
+            wlScroll.Value = 0
+            CType(wlScroll, Control).Size = New Size(200, 17)
+            ClickAt(wlScroll, 150, 8)
+            Assert.True(wlScroll.Value > 0S)
         End Using
     End Sub
 

@@ -22,8 +22,14 @@ Public Class OleAndSubclassTests
             Assert.Equal("dragged", received)
             Assert.Equal({"/tmp/a.txt"}, files.ToArray())
             Assert.Equal(DragDropEffects.Copy, e.Effect)
+            Dim three As New VB6DataObjectFiles()
+            three.AddRange({"a.txt", "b.txt", "c.txt"})
+            three.Remove(2)
+            Assert.Equal({"a.txt", "c.txt"}, three.Cast(Of String)().ToArray())
         End Using
     End Sub
+
+    Private Const WM_WINDOWPOSCHANGED As Integer = &H47
 
     <Fact>
     Public Sub SubclassersSeeTheWindowMessages()
@@ -45,8 +51,11 @@ Public Class OleAndSubclassTests
                                                             End Function)
             frm.Text = "again"
             frm.Refresh()
+            ' Resizing sends messages whose LParam points at a structure: they pass on whole.
+            CType(frm, Form).Size = New Size(300, 260)
+            Application.DoEvents()
             subclasser.Dispose()
-            Assert.NotEmpty(vb6Seen)
+            Assert.Contains(WM_WINDOWPOSCHANGED, vb6Seen)
         End Using
     End Sub
 
