@@ -100,8 +100,15 @@ Public Class VB6ControlCollection
                     Then Err.Raise(727, , String.Format("There is already a control with the name '{0}'", name))
         End If
 
-        ' Only a public parameterless constructor is used.
-        Dim comp As IVB6Component = TryCast(Activator.CreateInstance(compType, False), IVB6Component)
+        ' A component with an IContainer constructor, such as a timer, joins the form's container,
+        ' as VB6ControlArray.Load does; any other takes a public parameterless constructor.
+        Dim owner As IVB6ComponentContainer = TryCast(Me.Parent, IVB6ComponentContainer)
+        Dim comp As IVB6Component
+        If owner IsNot Nothing AndAlso compType.GetConstructor({GetType(IContainer)}) IsNot Nothing Then
+            comp = TryCast(Activator.CreateInstance(compType, owner.ComponentsNET), IVB6Component)
+        Else
+            comp = TryCast(Activator.CreateInstance(compType, False), IVB6Component)
+        End If
         Dim ctrl As Control = TryCast(comp, Control)
 
         If TypeOf comp Is ISupportInitialize Then CType(comp, ISupportInitialize).BeginInit()

@@ -1833,6 +1833,14 @@ Public Partial Class VB6Form
     Public Shadows Sub Close()
         ' ClosingByCode makes OnFormClosing report vbFormCode instead of the close reason.
         FormCloseStatus = FormClosingStatus.ClosingByCode
+        ' A form loaded but never shown has no window, and MyBase.Close would only dispose it: it
+        ' gets QueryUnload and Unload here, a Cancel keeps it, and it leaves Forms.
+        If Not IsHandleCreated Then
+            Dim e As New FormClosingEventArgs(CloseReason.None, False)
+            OnFormClosing(e)
+            If e.Cancel Then Return
+            If VB6Methods.Forms6 IsNot Nothing Then VB6Methods.Forms6.LoadedForms.Remove(Me)
+        End If
         MyBase.Close()
     End Sub
 
@@ -1927,8 +1935,13 @@ Public Partial Class VB6Form
         If owner IsNot Nothing Then owner.AddOwnedForm(Me)
         ' Without a running message loop, a non-MDI form becomes the main form through
         ' Application.Run. That call returns only when the form closes, whatever modal says.
-        If Not Application.MessageLoop AndAlso Not IsMdiChild Then
-            Application.Run(Me)
+        If Not Application.MessageLoop AndAlso RunningLoops = 0 AndAlso Not IsMdiChild Then
+            RunningLoops += 1
+            Try
+                Application.Run(Me)
+            Finally
+                RunningLoops -= 1
+            End Try
         ElseIf modal = 0 OrElse Me.Modal Then
             ' A form that is already modal is shown modeless rather than through a nested
             ' ShowDialog.
@@ -1937,6 +1950,12 @@ Public Partial Class VB6Form
             MyBase.ShowDialog()
         End If
     End Sub
+
+    ''' <summary>
+    ''' The message loops that the library runs: the start-up form's, or one that Show started.
+    ''' Mono leaves Application.MessageLoop False after a dialog although the loop still runs.
+    ''' </summary>
+    Friend Shared RunningLoops As Integer
 
     Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
         ' The owner link is removed before the base handlers run. HasBeenClosed is set last so

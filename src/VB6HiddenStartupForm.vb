@@ -15,7 +15,9 @@ Friend Class VB6HiddenStartupForm
         'Remember this form is running as the Sub Main procedure
         MainMethod = Reflection.Assembly.GetEntryAssembly.EntryPoint
         Instance = New VB6HiddenStartupForm
+        VB6Form.RunningLoops += 1
         Application.Run(Instance)
+        VB6Form.RunningLoops -= 1
         Return True
     End Function
 

@@ -155,6 +155,8 @@ Public Module VB6Methods
         Dim vb6form = TryCast(form, Form)
         If (vb6form Is Nothing) Then
             VB6Errors.CantUnload(Nothing)
+        ElseIf TypeOf form Is VB6Form Then
+            Unload6(CType(form, VB6Form))
         Else
             vb6form.Close()
         End If

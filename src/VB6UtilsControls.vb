@@ -261,7 +261,11 @@ Partial Public NotInheritable Class VB6Utils
     ''' </summary>
     Public Shared Function GetMainMenuHeight(ByVal ctrl As Control) As Integer
         Dim frm As Form = TryCast(ctrl, Form)
-        If frm Is Nothing OrElse frm.MainMenuStrip Is Nothing OrElse Not frm.MainMenuStrip.Visible Then Return 0
+        If frm Is Nothing OrElse frm.MainMenuStrip Is Nothing Then Return 0
+        ' A VB6 menu bar keeps its own Visible flag: the base Visible reads False while the form is
+        ' hidden, as it is in its constructor.
+        Dim vb6Menu As VB6MainMenu = TryCast(frm.MainMenuStrip, VB6MainMenu)
+        If Not If(vb6Menu IsNot Nothing, vb6Menu.Visible, frm.MainMenuStrip.Visible) Then Return 0
         Return frm.MainMenuStrip.Height
     End Function
 

@@ -73,7 +73,8 @@ Partial Public NotInheritable Class VB6Utils
         If comp Is Nothing Then Return
         Dim index As Short = GetControlIndex(comp)
         If index < 0 Then Return
-        Dim target As Object = If(TryCast(sender, Control)?.FindForm(), CObj(GetComponentContainer(sender)))
+        ' A menu item is neither a control nor held by a form: its Parent names the form.
+        Dim target As Object = If(TryCast(sender, Control)?.FindForm(), If(CObj(GetComponentContainer(sender)), comp.Parent))
         If target Is Nothing Then Return
         Dim mi As MethodInfo = target.GetType().GetMethod(GetControlName(comp) & "_" & eventName, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
         If mi Is Nothing Then Return

@@ -38,6 +38,16 @@ Public Class FormTests
         Assert.False(frm.Log.Contains("Unload"))
         Unload6(frm)
         Assert.Equal("Unload", frm.Log.Last())
+        ' A form loaded and never shown unloads the same way.
+        Dim loaded As EventForm = Nothing
+        Load6(loaded)
+        Assert.Contains(loaded, Forms6.Cast(Of Form)())
+        Unload6(loaded)
+        Assert.Equal({"Load", "Resize", "QueryUnload 1", "keep"}, loaded.Log)
+        Assert.Contains(loaded, Forms6.Cast(Of Form)())
+        Unload6(loaded)
+        Assert.Equal("Unload", loaded.Log.Last())
+        Assert.DoesNotContain(loaded, Forms6.Cast(Of Form)())
     End Sub
 
     <Fact>
@@ -78,16 +88,30 @@ Public Class FormTests
         Public WithEvents MainMenu1 As New VB6MainMenu()
         Public WithEvents mnuFile As New VB6Menu() With {.Name = "mnuFile"}
         Public WithEvents mnuOpen As New VB6Menu() With {.Name = "mnuOpen"}
+        Public ReadOnly mnuRecent_000 As New VB6Menu() With {.Name = "mnuRecent_000"}
+        Public mnuRecent As VB6ControlArray(Of VB6Menu)
         Public Clicked As Integer
+        Public RecentClicked As New List(Of Short)
+
+        Public ReadOnly Text1 As New VB6TextBox()
 
         Public Sub New()
             Controls.Add(MainMenu1)
+            MainMenuStrip = MainMenu1
             MainMenu1.Items.Add(mnuFile)
             mnuFile.DropDownItems.Add(mnuOpen)
+            mnuFile.DropDownItems.Add(mnuRecent_000)
+            mnuRecent = New VB6ControlArray(Of VB6Menu)(mnuRecent_000)
+            Controls.Add(Text1)
+            Text1.Top = 240
         End Sub
 
         Private Sub mnuOpen_Click() Handles mnuOpen.Click
             Clicked += 1
+        End Sub
+
+        Private Sub mnuRecent_Click(ByRef index As Short)
+            RecentClicked.Add(index)
         End Sub
     End Class
 
@@ -100,6 +124,16 @@ Public Class FormTests
             Assert.Equal(1, frm.Clicked)
             Assert.True(frm.mnuOpen.Checked)
             Assert.Equal("&Open", frm.mnuOpen.Caption)
+            ' The loaded items of a menu array reach the form's handler with their index.
+            frm.mnuRecent.Load(1)
+            frm.mnuRecent.Load(2)
+            frm.mnuRecent(2).PerformClick()
+            frm.mnuRecent(1).PerformClick()
+            Assert.Equal({2S, 1S}, frm.RecentClicked.ToArray())
+            ' A control placed in the constructor keeps its place below the menu bar.
+            CType(frm, Form).Show()
+            Assert.Equal(240.0F, frm.Text1.Top)
+            Assert.True(frm.Text1.Bounds.Top >= frm.MainMenuStrip.Bottom)
         End Using
     End Sub
 
@@ -147,6 +181,9 @@ Public Class FormTests
             Assert.Equal(711, LanguageTests.ErrorNumber(Sub() frm.Controls6.Add("No.Such", "x")))
             frm.Controls6.Remove("cmdNew")
             Assert.Equal(before, frm.Controls6.Count)
+            Dim tmr As Object = frm.Controls6.Add("VB.Timer", "tmrNew")
+            Assert.IsType(Of VB6Timer)(tmr)
+            Assert.Same(tmr, frm.Controls6("tmrNew"))
         End Using
     End Sub
 

@@ -19,6 +19,15 @@ Public Class StartTests
         Assert.Equal({"Main", "Load", "Activate", "QueryUnload 1", "Unload", "End"}, RunStartProgram("show"))
     End Sub
 
+    ''' <summary>
+    ''' After a modal form, a modeless Show returns at once, and the program still ends with the
+    ''' last form.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowAfterADialogRunsInTheSameLoop()
+        Assert.Equal({"Main", "Main", "Load", "Activate", "QueryUnload 1", "Unload", "Load", "Shown", "Activate", "QueryUnload 1", "Unload", "End"}, RunStartProgram("dialog"))
+    End Sub
+
     Private Shared Function RunStartProgram(ByVal argument As String) As String()
         Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(StartTests).Assembly.Location), "StartProgram.exe")
         Dim info As New ProcessStartInfo("mono", ControlChars.Quote & exe & ControlChars.Quote & " " & argument) With {.UseShellExecute = False, .RedirectStandardOutput = True}

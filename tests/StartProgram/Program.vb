@@ -17,6 +17,14 @@ Module Program
             Exit Sub
         End If
         Dim frm As New StartForm()
+        If Environment.GetCommandLineArgs().Contains("dialog") Then
+            ' After a modal form, Show runs the next form in the same loop and returns at once.
+            Dim dialog As New StartForm()
+            dialog.Show(1)
+            frm.Show()
+            Console.WriteLine("Shown")
+            Exit Sub
+        End If
         frm.Show()
     End Sub
 
