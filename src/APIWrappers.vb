@@ -49,11 +49,20 @@ Namespace Internal
 
         ''' <summary>
         ''' The OLE color of a pixel of an AutoRedraw buffer, by the device handle of its
-        ''' Graphics; -1 for any other surface or a point outside it, as VB6's Point returns.
+        ''' Graphics, or else of the window ctrl, as it shows on the screen; -1 for a point outside
+        ''' it, as VB6's Point returns.
         ''' </summary>
-        Friend Shared Function GetPixelColor(ByVal hdc As IntPtr, ByVal x As Integer, ByVal y As Integer) As Integer
+        Friend Shared Function GetPixelColor(ByVal hdc As IntPtr, ByVal x As Integer, ByVal y As Integer, ByVal ctrl As Control) As Integer
             Dim entry As KeyValuePair(Of BufferedGraphics, Size)
-            If Not BufferHdcs.TryGetValue(hdc, entry) Then Return -1
+            If Not BufferHdcs.TryGetValue(hdc, entry) Then
+                If x < 0 OrElse y < 0 OrElse x >= ctrl.ClientSize.Width OrElse y >= ctrl.ClientSize.Height Then Return -1
+                Using pixel As New Bitmap(1, 1)
+                    Using g As Graphics = Graphics.FromImage(pixel)
+                        g.CopyFromScreen(ctrl.PointToScreen(New Point(x, y)), Point.Empty, New Size(1, 1))
+                    End Using
+                    Return ColorTranslator.ToOle(pixel.GetPixel(0, 0))
+                End Using
+            End If
             If x < 0 OrElse y < 0 OrElse x >= entry.Value.Width OrElse y >= entry.Value.Height Then Return -1
             Using bmp As New Bitmap(entry.Value.Width, entry.Value.Height)
                 Using g As Graphics = Graphics.FromImage(bmp)

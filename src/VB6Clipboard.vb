@@ -14,19 +14,27 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' Defaults to bitmap, matching the legacy Clipboard object's default.
     ''' </summary>
     Public Function GetData(Optional ByVal format As VBRUN.ClipBoardConstants = VBRUN.ClipBoardConstants.vbCFBitmap) As Object
-        Return My.Computer.Clipboard.GetData(ClipboardConstant2DataFormat(format))
+        Dim dataFormat As String = ClipboardConstant2DataFormat(format)
+        Dim value As Object = My.Computer.Clipboard.GetData(dataFormat)
+        ' Mono's clipboard gives no picture back: while it still holds the format, the data that
+        ' SetData put there is returned.
+        If value Is Nothing AndAlso dataFormat = m_DataFormat AndAlso My.Computer.Clipboard.ContainsData(dataFormat) Then value = m_Data
+        Return value
     End Function
+
+    Private m_Data As Object
+    Private m_DataFormat As String
 
     Public Function GetFormat(ByVal format As VBRUN.ClipBoardConstants) As Boolean
         Return My.Computer.Clipboard.ContainsData(ClipboardConstant2DataFormat(format))
     End Function
 
     ''' <summary>
-    ''' A negative format (default -1) reads unformatted text. Any non-negative value other than
-    ''' vbCFRTF reads plain Text.
+    ''' A format of -1 (the default) reads unformatted text. Any value other than vbCFRTF reads
+    ''' plain Text.
     ''' </summary>
     Public Function GetText(Optional ByVal format As Integer = -1) As String
-        If format < 0 Then
+        If format = -1 Then
             Return My.Computer.Clipboard.GetText()
         Else
             Return My.Computer.Clipboard.GetText(ClipboardConstant2TextDataFormat(format))
@@ -38,6 +46,8 @@ Imports Microsoft.VisualBasic.Compatibility
             Optional ByVal format As VBRUN.ClipBoardConstants = VBRUN.ClipBoardConstants.vbCFBitmap)
 
         My.Computer.Clipboard.SetData(ClipboardConstant2DataFormat(format), data)
+        m_Data = data
+        m_DataFormat = ClipboardConstant2DataFormat(format)
 
         ' A DIB is stored under both Bitmap and Dib, so readers asking for either format find it.
         If format = VBRUN.ClipBoardConstants.vbCFDIB Then _
@@ -45,7 +55,8 @@ Imports Microsoft.VisualBasic.Compatibility
     End Sub
 
     Public Sub SetText(ByVal str As String, Optional ByVal format As Integer = -1)
-        If format < 0 Then
+        ' -1 is the default; vbCFRTF is below 0 too.
+        If format = -1 Then
             My.Computer.Clipboard.SetText(str)
         Else
             My.Computer.Clipboard.SetText(str, ClipboardConstant2TextDataFormat(format))

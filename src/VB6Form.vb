@@ -1343,7 +1343,7 @@ Public Partial Class VB6Form
         ' The held HDC is released so gr can hand out its own, then taken again; m_hDC can
         ' change across this call.
         If m_hDC Then m_hDCGraphics.ReleaseHdc()
-        Dim value As Integer = APIWrappers.GetPixelColor(gr.GetHdc(), p.X, p.Y)
+        Dim value As Integer = APIWrappers.GetPixelColor(gr.GetHdc(), p.X, p.Y, Me)
         gr.ReleaseHdc()
         If m_hDC Then m_hDC = m_hDCGraphics.GetHdc().ToInt32()
         ReleaseGraphics(gr)
@@ -1462,7 +1462,8 @@ Public Partial Class VB6Form
         Dim gr As Graphics = AllocateGraphics(Nothing)
         Dim noIgnoreMenu As Boolean = Not TypeOf Me Is VB6Form
         Dim pStart As Point = ScaleCoordsToPixels(x1, y1, ignoreMenu:=noIgnoreMenu)
-        Dim pStart2 As Point = ScaleCoordsToPixels(x2, y2, ignoreMenu:=noIgnoreMenu)
+        ' The source point is a place in the picture: no scale origin and no menu bar.
+        Dim pStart2 As Point = ScaleCoordsToPixels(x2, y2, isSize:=True)
         Dim pSize, pSize2 As Point
         ' Source extent in pixels: a picture 200 pixels wide, read from source x 50, gives
         ' 150.
@@ -1845,7 +1846,15 @@ Public Partial Class VB6Form
     End Sub
 
     Public Sub ValidateControls()
-        If Not Validate() Then VB6Errors.InvalidPropertyValue(Nothing)
+        ' Mono's ContainerControl.Validate validates nothing, so the active control raises its
+        ' Validating, and with it Validate, here; a Cancel raises 380.
+        Dim ctrl As Control = MyBase.ActiveControl
+        Do While TypeOf ctrl Is ContainerControl AndAlso CType(ctrl, ContainerControl).ActiveControl IsNot Nothing
+            ctrl = CType(ctrl, ContainerControl).ActiveControl
+        Loop
+        Dim e As New CancelEventArgs()
+        If ctrl IsNot Nothing AndAlso ctrl.CausesValidation Then GetType(Control).GetMethod("OnValidating", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, {e})
+        If e.Cancel Then VB6Errors.InvalidPropertyValue(Nothing)
     End Sub
 
     Public Shadows Event GotFocus As VB6EventHandler

@@ -1187,7 +1187,7 @@ Partial Public Class VB6PictureBox
     If m_hDC <> 0 Then m_hDCGraphics.ReleaseHdc()
     ' Same rule as in RenderAutoRedrawGraphics. The DC lent out through hDC is released first so
     ' this Graphics can hand out its own DC. m_hDC is refreshed afterwards and may change value.
-    Dim c As Integer = APIWrappers.GetPixelColor(gr.GetHdc(), pt.X, pt.Y)
+    Dim c As Integer = APIWrappers.GetPixelColor(gr.GetHdc(), pt.X, pt.Y, Me)
     gr.ReleaseHdc()
     If m_hDC <> 0 Then m_hDC = m_hDCGraphics.GetHdc().ToInt32()
     ReleaseGraphics(gr)

@@ -1841,7 +1841,7 @@ Partial Public Class VB6UserControl
         ' The outstanding hDC is released first so gr.GetHdc does not collide with it, then
         ' re-acquired. m_hDC may hold a different value afterwards.
         If m_hDC <> 0 Then m_hDCGraphics.ReleaseHdc()
-        Dim c As Integer = APIWrappers.GetPixelColor(gr.GetHdc(), p.X, p.Y)
+        Dim c As Integer = APIWrappers.GetPixelColor(gr.GetHdc(), p.X, p.Y, Me)
         gr.ReleaseHdc()
         ' re-acquire the HDC if necessary
         If m_hDC <> 0 Then m_hDC = m_hDCGraphics.GetHdc.ToInt32

@@ -195,6 +195,11 @@ Partial Public NotInheritable Class VB6Utils
         Dim align As ToolStripDropDownDirection = ToolStripDropDownDirection.BelowRight
         If (flags And VBRUN.MenuControlConstants.vbPopupMenuRightAlign) <> 0 Then align = ToolStripDropDownDirection.BelowLeft
         popup.Show(form, pt, align)
+        ' As in VB6, PopupMenu returns once the user has chosen, or closed the menu.
+        Do While popup.Visible
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
     End Sub
 
     ''' <summary>

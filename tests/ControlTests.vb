@@ -26,6 +26,12 @@ Public Class ControlTests
             Dim e As New KeyPressEventArgs("q"c)
             VB6Utils.DispatchKeyPressEvent(txt, e)
             Assert.Equal("Q"c, e.KeyChar)
+            ' ValidateControls validates the active control; a Cancel raises 380.
+            AddHandler txt.Validate, Sub(ByRef cancel As Boolean) cancel = (txt.Text = "")
+            CType(frm, Form).ActiveControl = txt
+            frm.ValidateControls()
+            txt.Text = ""
+            Assert.Equal(380, LanguageTests.ErrorNumber(Sub() frm.ValidateControls()))
         End Using
     End Sub
 
@@ -105,6 +111,7 @@ Public Class ControlTests
     ''' </summary>
     Friend Shared Sub ClickAt(ByVal ctrl As Control, ByVal x As Integer, ByVal y As Integer)
         Dim lParam As New IntPtr((y << 16) Or x)
+        SendMessage(ctrl, &H200, IntPtr.Zero, lParam)
         SendMessage(ctrl, &H201, New IntPtr(1), lParam)
         SendMessage(ctrl, &H202, IntPtr.Zero, lParam)
         Application.DoEvents()
@@ -138,6 +145,11 @@ Public Class ControlTests
             pic.Line(VBRUN.GraphicsOptions.BoxFilled, 2, 2, 12, 12, ToOleColor6(Color.Green))
             Assert.Equal(ToOleColor6(Color.Green), pic.Point(5, 5))
             Assert.Equal(-1, pic.Point(5000, 5))
+            ' Without AutoRedraw, Point reads the pixel that shows.
+            frm.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+            Application.DoEvents()
+            frm.Line(VBRUN.GraphicsOptions.BoxFilled, 150, 150, 170, 170, ToOleColor6(Color.Red))
+            Assert.Equal(ToOleColor6(Color.Red), frm.Point(160, 160))
         End Using
     End Sub
 

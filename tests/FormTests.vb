@@ -102,6 +102,9 @@ Public Class FormTests
             mnuFile.DropDownItems.Add(mnuOpen)
             mnuFile.DropDownItems.Add(mnuRecent_000)
             mnuRecent = New VB6ControlArray(Of VB6Menu)(mnuRecent_000)
+            MainMenu1.Items.Add(mnuPopup)
+            mnuPopup.DropDownItems.Add(mnuCut)
+            mnuPopup.Visible = False
             Controls.Add(Text1)
             Text1.Top = 240
         End Sub
@@ -112,6 +115,14 @@ Public Class FormTests
 
         Private Sub mnuRecent_Click(ByRef index As Short)
             RecentClicked.Add(index)
+        End Sub
+
+        Public WithEvents mnuPopup As New VB6Menu() With {.Name = "mnuPopup"}
+        Public WithEvents mnuCut As New VB6Menu() With {.Name = "mnuCut", .Caption = "Cut"}
+        Public ReadOnly Log As New List(Of String)
+
+        Private Sub mnuCut_Click() Handles mnuCut.Click
+            Log.Add("Cut")
         End Sub
     End Class
 
@@ -134,6 +145,28 @@ Public Class FormTests
             CType(frm, Form).Show()
             Assert.Equal(240.0F, frm.Text1.Top)
             Assert.True(frm.Text1.Bounds.Top >= frm.MainMenuStrip.Bottom)
+            frm.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+            frm.AutoRedraw = True
+            Using red As New Bitmap(20, 20)
+                Using g As Graphics = Graphics.FromImage(red)
+                    g.Clear(Color.Red)
+                End Using
+                frm.PaintPicture(red, 10, 10)
+            End Using
+            Assert.Equal(ToOleColor6(Color.Red), frm.Point(15, 15))
+            ' The usual popup, a hidden top-level menu, shows its items and waits for the user's
+            ' choice, whose Click runs first.
+            Dim chooser As New Timer() With {.Interval = 300}
+            AddHandler chooser.Tick, Sub()
+                                         chooser.Stop()
+                                         Dim popup As ToolStrip = frm.mnuCut.Owner
+                                         frm.Log.Add("shown " & (popup IsNot Nothing AndAlso popup.Visible AndAlso CType(frm.mnuCut, ToolStripItem).Visible))
+                                         If popup IsNot Nothing Then ControlTests.ClickAt(popup, frm.mnuCut.Bounds.X + 5, frm.mnuCut.Bounds.Y + 5)
+                                     End Sub
+            chooser.Start()
+            frm.PopupMenu(frm.mnuPopup)
+            frm.Log.Add("returned")
+            Assert.Equal({"shown True", "Cut", "returned"}, frm.Log)
         End Using
     End Sub
 

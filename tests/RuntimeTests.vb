@@ -119,6 +119,13 @@ Public Class RuntimeTests
         Clipboard6.SetText("copied")
         Assert.True(Clipboard6.GetFormat(VBRUN.ClipBoardConstants.vbCFText))
         Assert.Equal("copied", Clipboard6.GetText())
+        Clipboard6.SetText("{\rtf1 bold}", VBRUN.ClipBoardConstants.vbCFRTF)
+        Assert.True(Clipboard6.GetFormat(VBRUN.ClipBoardConstants.vbCFRTF))
+        Assert.Equal("{\rtf1 bold}", Clipboard6.GetText(VBRUN.ClipBoardConstants.vbCFRTF))
+        Dim pic As New Bitmap(4, 4)
+        Clipboard6.SetData(pic, VBRUN.ClipBoardConstants.vbCFBitmap)
+        Assert.True(Clipboard6.GetFormat(VBRUN.ClipBoardConstants.vbCFBitmap))
+        Assert.Same(pic, Clipboard6.GetData(VBRUN.ClipBoardConstants.vbCFBitmap))
     End Sub
 
     <Fact>
