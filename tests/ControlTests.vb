@@ -103,6 +103,17 @@ Public Class ControlTests
             Assert.True(bar.Value < 16S)
             Assert.Equal(3, changes)
             Assert.Equal(0, scrolls)
+            ' Dragging the thumb raises Scroll; its release, Change.
+            bar.Value = 10
+            changes = 0
+            SendMessage(bar, &H200, IntPtr.Zero, New IntPtr((8 << 16) Or 22))
+            SendMessage(bar, &H201, New IntPtr(1), New IntPtr((8 << 16) Or 22))
+            SendMessage(bar, &H200, New IntPtr(1), New IntPtr((8 << 16) Or 100))
+            Assert.True(scrolls > 0)
+            Assert.Equal(0, changes)
+            SendMessage(bar, &H202, IntPtr.Zero, New IntPtr((8 << 16) Or 100))
+            Assert.True(bar.Value > 10S)
+            Assert.Equal(1, changes)
         End Using
     End Sub
 
