@@ -595,6 +595,9 @@ Public Module VB6Methods
             Dim value As Date = CDate6(expression)
             expression = value
 
+            ' A named format, such as "Long Time", goes to Format as it is.
+            If Regex.IsMatch(style, "^(general|long|medium|short) (date|time)$", RegexOptions.IgnoreCase) Then Return Format(value, style)
+
             ' AMPM, AM/PM or A/P makes h the 12-hour clock, otherwise h uses the 24-hour clock
             If Regex.IsMatch(style, "AMPM|AM/PM|A/P", RegexOptions.IgnoreCase) Then
                 ' AMPM is the locale's designator; AM/PM and A/P give the half written in the

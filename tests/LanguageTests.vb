@@ -103,6 +103,7 @@ Public Class LanguageTests
         Assert.Equal("02:07 PM", Format6(d, "hh:mm AMPM"))
         Assert.Equal("1", Format6(d, "q"))
         Assert.Equal("3", Format6(d, "w"))
+        Assert.Equal(Format(d, "Long Time"), Format6(d, "Long Time"))
     End Sub
 
     <Fact>
