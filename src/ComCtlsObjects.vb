@@ -48,12 +48,12 @@ Public Class VB6Buttons
          item.TextAlign = ContentAlignment.MiddleRight
       End If
       ' ButtonWidth and ButtonHeight are held in the toolbar's units and converted to pixels for
-      ' the strip item; 0, their default, fits the item to its picture and caption.
+      ' the strip item; a button is never smaller than its picture and caption need.
       Dim textSize As Size = TextRenderer.MeasureText(item.Text, item.Font)
       Dim imageSize As Size = If(item.Image Is Nothing, Size.Empty, item.Image.Size)
       Dim fit As Size = New Size(8, 6) + If(item.TextImageRelation = TextImageRelation.ImageAboveText, New Size(Math.Max(textSize.Width, imageSize.Width), textSize.Height + imageSize.Height), New Size(textSize.Width + imageSize.Width, Math.Max(textSize.Height, imageSize.Height)))
-      item.Width = If(ParentControl.ButtonWidth > 0, VB6Utils.ToPixelX(ParentControl, ParentControl.ButtonWidth, True), fit.Width)
-      item.Height = If(ParentControl.ButtonHeight > 0, VB6Utils.ToPixelY(ParentControl, ParentControl.ButtonHeight, True), fit.Height)
+      item.Width = Math.Max(VB6Utils.ToPixelX(ParentControl, ParentControl.ButtonWidth, True), fit.Width)
+      item.Height = Math.Max(VB6Utils.ToPixelY(ParentControl, ParentControl.ButtonHeight, True), fit.Height)
       ' The toolbar grows to its tallest button.
       Dim strip As ToolStrip = ParentControl.ToolStrip
       If strip.DisplayRectangle.Height < item.Height Then

@@ -8,6 +8,7 @@ Imports Microsoft.VisualBasic.Compatibility
 
     Public Sub Clear()
         My.Computer.Clipboard.Clear()
+        m_Data = New DataObject()
     End Sub
 
     ''' <summary>
@@ -18,12 +19,12 @@ Imports Microsoft.VisualBasic.Compatibility
         Dim value As Object = My.Computer.Clipboard.GetData(dataFormat)
         ' Mono's clipboard gives no picture back: while it still holds the format, the data that
         ' SetData put there is returned.
-        If value Is Nothing AndAlso dataFormat = m_DataFormat AndAlso My.Computer.Clipboard.ContainsData(dataFormat) Then value = m_Data
+        If value Is Nothing AndAlso My.Computer.Clipboard.ContainsData(dataFormat) Then value = m_Data.GetData(dataFormat)
         Return value
     End Function
 
-    Private m_Data As Object
-    Private m_DataFormat As String
+    ' The formats set since the last Clear, which stay side by side on the clipboard as in VB6.
+    Private m_Data As New DataObject()
 
     Public Function GetFormat(ByVal format As VBRUN.ClipBoardConstants) As Boolean
         Return My.Computer.Clipboard.ContainsData(ClipboardConstant2DataFormat(format))
@@ -45,22 +46,22 @@ Imports Microsoft.VisualBasic.Compatibility
             ByVal data As Object, _
             Optional ByVal format As VBRUN.ClipBoardConstants = VBRUN.ClipBoardConstants.vbCFBitmap)
 
-        My.Computer.Clipboard.SetData(ClipboardConstant2DataFormat(format), data)
-        m_Data = data
-        m_DataFormat = ClipboardConstant2DataFormat(format)
+        m_Data.SetData(ClipboardConstant2DataFormat(format), data)
 
         ' A DIB is stored under both Bitmap and Dib, so readers asking for either format find it.
         If format = VBRUN.ClipBoardConstants.vbCFDIB Then _
-                My.Computer.Clipboard.SetData(DataFormats.Dib, data)
+                m_Data.SetData(DataFormats.Dib, data)
+        My.Computer.Clipboard.SetDataObject(m_Data)
     End Sub
 
     Public Sub SetText(ByVal str As String, Optional ByVal format As Integer = -1)
         ' -1 is the default; vbCFRTF is below 0 too.
         If format = -1 Then
-            My.Computer.Clipboard.SetText(str)
+            m_Data.SetText(str)
         Else
-            My.Computer.Clipboard.SetText(str, ClipboardConstant2TextDataFormat(format))
+            m_Data.SetText(str, ClipboardConstant2TextDataFormat(format))
         End If
+        My.Computer.Clipboard.SetDataObject(m_Data)
     End Sub
 
 #Region "Conversion Utils"

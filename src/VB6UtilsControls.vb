@@ -187,11 +187,16 @@ Partial Public NotInheritable Class VB6Utils
         For Each item As ToolStripItem In menu.DropDownItems
             items.Add(item)
         Next
+        ' Mono's Add leaves an item in its former collection too, whose layout would take it back.
+        menu.DropDownItems.Clear()
         Dim bold As ToolStripItem = TryCast(boldCommand, ToolStripItem)
         If bold IsNot Nothing Then bold.Font = New Font(bold.Font, FontStyle.Bold)
         popup.Items.AddRange(items.ToArray())
         ' The items go back to their menu when the popup closes.
-        AddHandler popup.Closed, Sub() menu.DropDownItems.AddRange(items.ToArray())
+        AddHandler popup.Closed, Sub()
+                                     popup.Items.Clear()
+                                     menu.DropDownItems.AddRange(items.ToArray())
+                                 End Sub
         Dim align As ToolStripDropDownDirection = ToolStripDropDownDirection.BelowRight
         If (flags And VBRUN.MenuControlConstants.vbPopupMenuRightAlign) <> 0 Then align = ToolStripDropDownDirection.BelowLeft
         popup.Show(form, pt, align)

@@ -516,16 +516,23 @@ Public Class VB6WLHScroll : Inherits HScrollBar : Implements IVB6Control
     ''' <exclude/>
     Protected Overrides Sub OnScroll(ByVal e As ScrollEventArgs)
         MyBase.OnScroll(e)
-        ' The flag must be set before Value is assigned, otherwise that assignment would raise
-        ' Change as well as Scroll.
-        isScrolling = True
+        ' Dragging the thumb raises Scroll; the value that an arrow, the track or the thumb's
+        ' release sets afterwards raises Change.
+        If e.Type = ScrollEventType.ThumbTrack Then
+            ' The flag must be set before Value is assigned, otherwise that assignment would raise
+            ' Change as well as Scroll.
+            isScrolling = True
 
-        'for the .NET HScrollBar, the Scroll event is raised before updating the Value property
-        Value = CShort(e.NewValue)
+            'for the .NET HScrollBar, the Scroll event is raised before updating the Value property
+            Value = CShort(e.NewValue)
 
-        ' Scroll is raised after the assignment, so its handlers already read the new Value.
-        VB6EventDispatcher.Raise(Me, "Scroll")
-        isScrolling = False
+            ' Scroll is raised after the assignment, so its handlers already read the new Value.
+            VB6EventDispatcher.Raise(Me, "Scroll")
+            isScrolling = False
+        ElseIf e.Type = ScrollEventType.ThumbPosition AndAlso Value = e.NewValue Then
+            ' Released where dragging left it, the value doesn't change again.
+            VB6EventDispatcher.Raise(Me, "Change")
+        End If
 
     End Sub
 

@@ -94,6 +94,9 @@ Public Class CommonControlTests
     Public Sub ToolbarButtonsRaiseButtonClick()
         Using frm As VB6Form = NewForm()
             Dim bar As New VB6Toolbar()
+            ' Designer code sets the saved button size, smaller than picture and caption need.
+            bar.ButtonWidth = 1050
+            bar.ButtonHeight = 390
             frm.Controls.Add(bar)
             bar.EndInit()
             Dim images As New VB6ImageList()

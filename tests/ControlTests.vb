@@ -246,12 +246,16 @@ Public Class ControlTests
             wlScroll.Max = 20
             wlScroll.Value = 12
             Assert.Equal(12S, CShort(wlScroll.Value))
-            ' A click on the track moves the box.
+            ' A click on an arrow moves the box one step and raises Change once, no Scroll.
             wlScroll.Max = 10
             wlScroll.Value = 0
             CType(wlScroll, Control).Size = New Size(200, 17)
-            ClickAt(wlScroll, 150, 8)
-            Assert.True(wlScroll.Value > 0S)
+            Dim scrollEvents As New List(Of String)
+            AddHandler wlScroll.Change, Sub() scrollEvents.Add("Change")
+            AddHandler wlScroll.Scroll, Sub() scrollEvents.Add("Scroll")
+            ClickAt(wlScroll, 195, 8)
+            Assert.Equal(1S, CShort(wlScroll.Value))
+            Assert.Equal({"Change"}, scrollEvents)
         End Using
     End Sub
 

@@ -103,7 +103,7 @@ Public Class FormTests
             mnuFile.DropDownItems.Add(mnuRecent_000)
             mnuRecent = New VB6ControlArray(Of VB6Menu)(mnuRecent_000)
             MainMenu1.Items.Add(mnuPopup)
-            mnuPopup.DropDownItems.Add(mnuCut)
+            mnuPopup.DropDownItems.AddRange(New ToolStripItem() {mnuCut})
             mnuPopup.Visible = False
             Controls.Add(Text1)
             Text1.Top = 240

@@ -122,10 +122,14 @@ Public Class RuntimeTests
         Clipboard6.SetText("{\rtf1 bold}", VBRUN.ClipBoardConstants.vbCFRTF)
         Assert.True(Clipboard6.GetFormat(VBRUN.ClipBoardConstants.vbCFRTF))
         Assert.Equal("{\rtf1 bold}", Clipboard6.GetText(VBRUN.ClipBoardConstants.vbCFRTF))
+        ' Each format replaces only its own, until Clear.
         Dim pic As New Bitmap(4, 4)
-        Clipboard6.SetData(pic, VBRUN.ClipBoardConstants.vbCFBitmap)
+        Clipboard6.SetData(pic, VBRUN.ClipBoardConstants.vbCFDIB)
         Assert.True(Clipboard6.GetFormat(VBRUN.ClipBoardConstants.vbCFBitmap))
-        Assert.Same(pic, Clipboard6.GetData(VBRUN.ClipBoardConstants.vbCFBitmap))
+        Assert.Same(pic, Clipboard6.GetData(VBRUN.ClipBoardConstants.vbCFDIB))
+        Assert.Equal("copied", Clipboard6.GetText(VBRUN.ClipBoardConstants.vbCFText))
+        Clipboard6.Clear()
+        Assert.False(Clipboard6.GetFormat(VBRUN.ClipBoardConstants.vbCFText))
     End Sub
 
     <Fact>
