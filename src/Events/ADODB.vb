@@ -56,7 +56,9 @@ Namespace Events
             End If
 
             ' fCancelDisplay is a local value-type copy, so a handler's change reaches the caller
-            ' only through this store back into args. It is the only slot written back here.
+            ' only through this store back into args. Description, also ByRef, is written back the
+            ' same way.
+            args(1) = Description
             args(6) = fCancelDisplay
         End Sub
 
