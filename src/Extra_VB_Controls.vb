@@ -64,7 +64,7 @@ Public Class VB6MSComm
             Control.CommPort = value
         End Set
     End Property
-    <Category("Behavior"), DefaultValue(GetType(MSCommLib.HandshakingConstants), "0")>  _
+    <Category("Behavior"), DefaultValue(GetType(MSCommLib.HandshakeConstants), "0")>  _
     Public Property Handshaking() As MSCommLib.HandshakeConstants
         Get
             Return CType(Control.Handshaking, MSCommLib.HandshakeConstants)
