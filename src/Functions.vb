@@ -79,18 +79,20 @@ Friend Module Functions
     ''' </summary>
     Function RemoveDictionaryValue(Of K, V)(ByVal dict As Dictionary(Of K, V), ByVal value As V) As Boolean
         Dim key As K = Nothing
+        Dim found As Boolean = False
 
         For Each kvp As KeyValuePair(Of K, V) In dict
-            If kvp.Value.Equals(value) Then
+            If System.Object.Equals(kvp.Value, value) Then
                 key = kvp.Key
+                found = True
 
                 Exit For
             End If
         Next
 
-        If key IsNot Nothing Then dict.Remove(key)
+        If found Then dict.Remove(key)
 
-        Return (key IsNot Nothing)
+        Return found
     End Function
 
 #End Region
@@ -516,7 +518,7 @@ Friend Module Functions
 
         If Not System.IO.Path.IsPathRooted(exePath) Then exePath = System.IO.Path.Combine(My.Application.Info.DirectoryPath, exePath)
 
-        Dim p As New System.Diagnostics.Process
+        Using p As New System.Diagnostics.Process
         p.StartInfo = New System.Diagnostics.ProcessStartInfo(exePath, command)
 
         p.StartInfo.UseShellExecute = False
@@ -534,6 +536,7 @@ Friend Module Functions
         p.WaitForExit()
 
         Return p.ExitCode
+        End Using
     End Function
 
 #End Region
