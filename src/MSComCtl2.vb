@@ -46,7 +46,7 @@ Partial Public Class MSComCtl2
 
     Public Enum AppearanceConstants
         cc2Flat = 0
-        cc23D = &H0
+        cc23D = &H1
     End Enum
 
     Public Enum OrientationConstants
