@@ -111,7 +111,10 @@ Imports VB = Microsoft.VisualBasic
             ' filled.
             If VB6Utils.IsDesignMode Then Return
 
-            If value Is Nothing Then Return
+            If value Is Nothing Then
+                Me.Recordset = Nothing
+                Return
+            End If
             ' An underlying recordset that is not ADODB leaves Recordset Nothing, so both update
             ' directions do nothing.
             Me.Recordset = TryCast(value.UnderlyingRecordset, ADODB.Recordset)
