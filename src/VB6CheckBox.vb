@@ -195,6 +195,9 @@ Public Class VB6CheckBox
 
 #Region "SetMaskColor()"
 
+    ' The masked copy of the background image most recently built by SetMaskColor.
+    Private m_MaskedBitmap As Bitmap
+
     ''' <summary>
     ''' Runs on every MaskColor or UseMaskColor assignment. It does nothing unless UseMaskColor
     ''' is True, MaskColor differs from the default and a BackgroundImage is set.
@@ -202,6 +205,7 @@ Public Class VB6CheckBox
     Private Sub SetMaskColor()
 
         ' set masked color only if required
+        Dim previous As Bitmap = m_MaskedBitmap
         If UseMaskColor Then
             ' set mask color
             Dim bitmap As Bitmap
@@ -211,7 +215,11 @@ Public Class VB6CheckBox
                 ' replaces BackgroundImage.
                 bitmap = New Bitmap(MyBase.BackgroundImage)
                 bitmap.MakeTransparent(MaskColor)
+                Dim replacesPrevious As Boolean = previous IsNot Nothing AndAlso previous Is MyBase.BackgroundImage
                 MyBase.BackgroundImage = bitmap
+                m_MaskedBitmap = bitmap
+                ' the masked copy built earlier by this control is no longer shown
+                If replacesPrevious Then previous.Dispose()
             End If
         End If
     End Sub
