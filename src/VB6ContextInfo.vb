@@ -10,8 +10,8 @@ Public Class VB6ContextInfo
     ''' Returns the activity GUID for a Web page.
     ''' </summary>
     Public Function GetActivityId() As String
-        ' Returns the transaction ID, the same value as GetTransactionId.
-        Return ContextUtil.TransactionId.ToString()
+        ' Returns the activity ID of the current COM+ context.
+        Return ContextUtil.ActivityId.ToString()
     End Function
 
     ''' <summary>

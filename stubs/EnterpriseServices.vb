@@ -12,6 +12,7 @@ Namespace System.EnterpriseServices
     Public NotInheritable Class ContextUtil
 
         <ThreadStatic()> Private Shared m_ContextId As Guid
+        <ThreadStatic()> Private Shared m_ActivityId As Guid
         <ThreadStatic()> Private Shared m_Properties As Dictionary(Of String, Object)
 
         Private Sub New()
@@ -21,6 +22,16 @@ Namespace System.EnterpriseServices
             Get
                 If m_ContextId = Guid.Empty Then m_ContextId = Guid.NewGuid()
                 Return m_ContextId
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The thread's one activity.
+        ''' </summary>
+        Public Shared ReadOnly Property ActivityId As Guid
+            Get
+                If m_ActivityId = Guid.Empty Then m_ActivityId = Guid.NewGuid()
+                Return m_ActivityId
             End Get
         End Property
 
