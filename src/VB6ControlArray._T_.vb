@@ -199,8 +199,10 @@ Public Class VB6ControlArray(Of T As IVB6Component)
 
         If TypeOf ctrl Is System.Windows.Forms.Control Then
             Dim ctls As System.Windows.Forms.Control = TryCast(ctrl, System.Windows.Forms.Control)
+            Dim frm As System.Windows.Forms.Form = ctls.FindForm()
             ctls.Parent.Controls.Remove(ctls)
-            If ctls.HasChildren Then ctls.FindForm.Refresh()
+            If ctls.HasChildren Then frm.Refresh()
+            ctls.Dispose()
             'MenuSeparator
         ElseIf TypeOf ctrl Is VB6Menu Then
             Dim mnu As VB6Menu = TryCast(ctrl, VB6Menu)
@@ -215,7 +217,7 @@ Public Class VB6ControlArray(Of T As IVB6Component)
         Else
             Dim ctls As System.ComponentModel.Component = TryCast(ctrl, System.ComponentModel.Component)
 
-            ctls.Container.Remove(ctls)
+            If ctls.Container IsNot Nothing Then ctls.Container.Remove(ctls)
             Dim ownerForm As IVB6ComponentContainer = Nothing
             If TypeOf ctls Is IVB6HasParentForm Then
                 ' ParentForm is captured before it is cleared so the form can still be
