@@ -145,8 +145,9 @@ Public Class VB6ControlCollection
     Private Sub RemoveComponent(ByVal comp As Component)
         Dim ctrl As Control = TryCast(comp, Control)
         If ctrl IsNot Nothing Then
+            Dim frm As Form = ctrl.FindForm
             ctrl.Parent.Controls.Remove(ctrl)
-            If ctrl.HasChildren Then ctrl.FindForm.Refresh()
+            If ctrl.HasChildren Then frm.Refresh()
 
         ElseIf TypeOf comp Is IVB6HasParentForm Then
             Dim ownerForm As IVB6ComponentContainer = CType(comp, IVB6HasParentForm).ParentForm
