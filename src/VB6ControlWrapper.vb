@@ -40,7 +40,7 @@ Public MustInherit Class VB6ControlWrapper
         ' InnerControl but are completely related to the VB6 Control
         Me.MousePointer = Me.MousePointer
         Me.MouseIcon = Me.MouseIcon
-        Me.ToolTipText = Me.ToolTipText
+        Me.ToolTipText = m_ToolTipText
 
     End Sub
 
