@@ -13,8 +13,8 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 #Region "Private variables"
 
 	''' <summary>
-	''' The row settings BoundColumn and ListField take effect only on the next Refill; only the
-	''' RowMember and RowSource setters call it.
+	''' The row settings BoundColumn, ListField, RowMember and RowSource each call Refill when
+	''' set.
 	''' </summary>
 	Private m_BoundColumn As String = ""
 	Private m_ListField As String = ""
@@ -125,6 +125,7 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 		End Get
 		Set(ByVal value As String)
 			m_BoundColumn = value
+			Refill()
 		End Set
 	End Property
 
@@ -139,6 +140,7 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 		End Get
 		Set(ByVal value As String)
 			m_ListField = value
+			Refill()
 		End Set
 	End Property
 
@@ -290,9 +292,10 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 	 , Browsable(False)> _
 	Public Property BoundText() As String
 		Get
-			' BoundValue is Nothing when Text matches no item, and ToString on it then raises
-			' NullReferenceException.
-			Return BoundValue.ToString()
+			' BoundValue is Nothing when Text matches no item; an empty string is returned then.
+			Dim v As Object = BoundValue
+			If v Is Nothing Then Return ""
+			Return v.ToString()
 		End Get
 		Set(ByVal value As String)
 			BoundValue = value
@@ -518,15 +521,15 @@ Public Class VB6DataCombo : Inherits ComboBox : Implements IVB6Control, IVB6Boun
 
 	Private Function GetMouseArea() As Short
 
-		Dim pos As Point = Control.MousePosition
+		Dim pos As Point = PointToClient(Control.MousePosition)
 		Dim button As Integer = 1	' assume the edit area
 
 		' The below-the-bottom test takes precedence over the button test. Positions come from
-		' Control.MousePosition, which is in screen coordinates.
-		If pos.Y > Bounds.Bottom Then
+		' Control.MousePosition, converted to client coordinates.
+		If pos.Y > ClientRectangle.Bottom Then
 			' the mouse is below the control's bottom border, on the list
 			button = 2
-		ElseIf pos.X > Bounds.Right - SystemInformation.VerticalScrollBarWidth Then
+		ElseIf pos.X > ClientRectangle.Right - SystemInformation.VerticalScrollBarWidth Then
 			' the mouse is on the dropdown button
 			button = 0
 		End If
