@@ -81,6 +81,7 @@ Public Class VB6DataList : Inherits ListBox : Implements IVB6Control : Implement
         End Get
         Set(value As String)
             m_BoundColumn = value
+            Refill()
         End Set
     End Property
     Private m_BoundColumn As String = ""
@@ -93,6 +94,7 @@ Public Class VB6DataList : Inherits ListBox : Implements IVB6Control : Implement
         End Get
         Set(value As String)
             m_ListField = value
+            Refill()
         End Set
     End Property
     Private m_ListField As String = ""
@@ -240,7 +242,9 @@ Public Class VB6DataList : Inherits ListBox : Implements IVB6Control : Implement
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property BoundText As String
         Get
-            Return BoundValue.ToString()
+            Dim value As Object = BoundValue
+            If value Is Nothing Then Return ""
+            Return value.ToString()
         End Get
         Set(value As String)
             BoundValue = value
