@@ -286,6 +286,8 @@ Public Class VB6DataObject
                 Return 8 ' vbCFDIB
             Case DataFormats.Palette
                 Return 9 ' vbCFPalette
+            Case DataFormats.EnhancedMetafile
+                Return 14 ' vbCFEMetafile
             Case DataFormats.Rtf
                 Return -16639 ' vbCFRTF
             Case DataFormats.SymbolicLink
