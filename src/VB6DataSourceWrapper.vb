@@ -40,7 +40,7 @@ Public Class VB6DataSourceWrapper
             Dim oldWrapper = GetWrapperByDataSource(dataSource)
 
             wrapper = New VB6DataSourceWrapper(recordset, dataSource)
-            Wrappers.Add(recordset, New WeakReference(wrapper))
+            Wrappers(recordset) = New WeakReference(wrapper)
 
             If oldWrapper IsNot Nothing Then
                 ' The list is copied before the loop, so the loop does not rely on the old
