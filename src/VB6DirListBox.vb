@@ -115,7 +115,7 @@ Partial Public Class VB6DirListBox
             ' Everything from the first bracket, brace or comma onward is dropped, along with
             ' trailing blanks.
             If pos >= 0 Then
-                value = value.Substring(0, pos - 1).TrimEnd()
+                value = value.Substring(0, pos).TrimEnd()
             End If
 
             ' Make sure a valid path is selected
@@ -830,7 +830,7 @@ Partial Public Class VB6DirListBox
 
         ' insert the text with full path in the DataObject.
         ' (In VB6 this happens even if there isn't an OLEStartDrag handler.)
-        If SelectedNode IsNot Nothing Then data.SetData(DataFormats.Text, SelectedNode.Text)
+        If SelectedNode IsNot Nothing Then data.SetData(DataFormats.Text, SelectedNode.FullPath.Replace(PathSeparator & PathSeparator, PathSeparator))
 
     End Sub
 
