@@ -227,9 +227,9 @@ Imports VBRUN
                 ' Normal is reported only for files that have no other attribute set, so turning
                 ' it off drops only those files.
                 If (Not Normal) Then If ((attrib And IO.FileAttributes.Normal) <> 0) Then include = False
-                If (m_FileName <> "") Then If (file.ToLower = m_FileName.ToLower) Then include = False
                 If (include) Then Items.Add(file)
             Next
+            If (m_FileName <> "") Then SelectedIndex = FindStringExact(m_FileName)
         Catch e1 As IO.DriveNotFoundException
             VB6Errors.DeviceUnavailable(Nothing)
         Catch e2 As IO.DirectoryNotFoundException
