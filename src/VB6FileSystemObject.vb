@@ -257,8 +257,10 @@ Public Class VB6FileSystemObject
     ' Returns a randomly generated temporary file or folder name that is useful for performing operations that require a temporary file or folder.
     Public Function GetTempName() As String
         ' GetTempFileName creates an empty file in the temp folder. Only its name is returned,
-        ' and the file is left on disk.
-        Return IO.Path.GetFileName(IO.Path.GetTempFileName)
+        ' and the file is removed from disk.
+        Dim tempFile As String = IO.Path.GetTempFileName
+        IO.File.Delete(tempFile)
+        Return IO.Path.GetFileName(tempFile)
     End Function
 
     ' [MoveFile(source, destination) equivalent]
