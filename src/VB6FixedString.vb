@@ -32,7 +32,7 @@ Public Class VB6FixedString
     ''' </summary>
     Public Property ValueAsciiZ() As String
         Get
-            Return Truncate(Me.Buffer.TrimEnd(), Me.BufferSize, ControlChars.NullChar)
+            Return Me.Buffer.TrimEnd(ControlChars.NullChar)
         End Get
         Set(ByVal value As String)
             ' Pads with null characters instead of spaces.
