@@ -224,8 +224,9 @@ Partial Public Class VB6FlatScrollBar: Implements IVB6Control
         ' Both bars raise Scroll; only the visible one counts.
         If sender IsNot Me.GetScrollBar() Then Exit Sub
         ' No Scroll event is raised when the position did not move.
-        If Me.Value = e.NewValue Then Exit Sub
-        Me.Value = CShort(e.NewValue)
+        If Me.GetScrollBar.Value = e.NewValue Then Exit Sub
+        Me.HScrollBar.Value = e.NewValue
+        Me.VScrollBar.Value = e.NewValue
         VB6EventDispatcher.Raise(Me, "Scroll")
     End Sub
 
