@@ -141,8 +141,11 @@ Public Class VB6Image
         ' and selectable.
         If VB6Utils.IsDesignMode Then Return
         Dim visibility = If(Visible AndAlso Not IsTransparent(), True, False)
-        If MyBase.Visible <> visibility Then
-            MyBase.Visible = visibility
+        ' The base getter reads False while the parent is hidden, so the value is always
+        ' assigned.
+        Dim changed = MyBase.Visible <> visibility
+        MyBase.Visible = visibility
+        If changed Then
             ' The container's TransparentControls is cleared only when the base visibility
             ' actually flips.
             Dim container = TryCast(Me.Container, IVB6ControlContainer)
@@ -189,6 +192,7 @@ Public Class VB6Image
             If m_BorderStyle <> value Then
                 m_BorderStyle = value
                 SetBorderStyle()
+                SetControlVisibility()
             End If
         End Set
     End Property
@@ -504,13 +508,13 @@ Public Class VB6Image
     End Sub
 
     Private Sub AutomaticDragOver(e As DragEventArgs, state As DragOverConstants)
-        If VB6Utils.IsDesignMode Then Return
+        If VB6Utils.IsDesignMode OrElse e.Data Is Nothing Then Return
         ' The effect is set only when a bitmap is offered and Copy or Move is allowed.
         ' Otherwise it is left as it was.
         If e.Data.GetDataPresent(DataFormats.Bitmap, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
-            ' KeyState bit 8 is the Ctrl key; Ctrl selects Copy when the source allows it,
-            ' otherwise the effect is Move.
-            If (e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0 Then
+            ' KeyState bit 8 is the Ctrl key; Ctrl selects Copy when the source allows it, as
+            ' does a source not allowing Move; otherwise the effect is Move.
+            If ((e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0) OrElse (e.AllowedEffect And DragDropEffects.Move) = 0 Then
                 e.Effect = DragDropEffects.Copy
             Else
                 e.Effect = DragDropEffects.Move
