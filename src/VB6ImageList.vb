@@ -219,7 +219,7 @@ Public Class VB6ImageList
         ' ListImages default member.
         Dim pic1 = ListImages(key1).Picture
         Dim pic2 = ListImages(key2).Picture
-        Dim ret As New Bitmap(pic1.Width, pic2.Width)
+        Dim ret As New Bitmap(pic1.Width, pic1.Height)
 
         Using g As Graphics = Graphics.FromImage(ret)
             Dim bmp1 As New Bitmap(pic1)
@@ -234,8 +234,10 @@ Public Class VB6ImageList
             Dim bmp2 As New Bitmap(pic2)
             bmp2.MakeTransparent(MaskColor)
 
-            g.DrawImage(bmp1, New PointF(0, 0))
             g.DrawImage(bmp2, New PointF(0, 0))
+            bmp1.Dispose()
+            bmp2.Dispose()
+            ia.Dispose()
 
             ' Leaving the Using block disposes only the Graphics; the returned bitmap stays
             ' valid and belongs to the caller.
@@ -432,6 +434,7 @@ Public Class VB6ListImage
                 g.DrawImage(Picture, New Rectangle(0, 0, bmp.Width, bmp.Height),
                             0, 0, bmp.Width, bmp.Height, GraphicsUnit.Pixel, ia)
             End Using
+            ia.Dispose()
         Else
             ' unsupported Style enum
             VB6Errors.UnsupportedMember(Me, "The Draw method does not support the imlSelected and imlFocus values for the Style parameter.")
@@ -452,6 +455,7 @@ Public Class VB6ListImage
             ' here.
             g.DrawImage(bmp, X, Y)
         End Using
+        bmp.Dispose()
     End Sub
 
     Public Function ExtractIcon() As Icon
@@ -469,6 +473,8 @@ Public Class VB6ListImage
         ' the GetHicon handle is destroyed. The copy stays valid after that.
         Dim ic3 As New Icon(ic2, ic2.Size)
         APIWrappers.DestroyIconHandle(p)
+        ic2.Dispose()
+        bmp.Dispose()
         Return ic3
     End Function
 End Class
