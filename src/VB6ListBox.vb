@@ -267,7 +267,9 @@ Public Class VB6ListBox
         If index = ListCount Then
           AddItem(value, -1)
         Else
-          DirectCast(MyBase.Items(index), ListBoxItem).Value = value
+          Dim lbItem As ListBoxItem = DirectCast(MyBase.Items(index), ListBoxItem)
+          lbItem.Value = value
+          MyBase.Items(index) = lbItem
         End If
       Finally
         IgnoreChangeEvent = False
@@ -400,6 +402,7 @@ Public Class VB6ListBox
   ' SelectedIndexChanged event raises VB6 Click event
   Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
     MyBase.OnSelectedIndexChanged(e)
+    If IgnoreChangeEvent Then Return
     ' DataChanged is set before Click is raised, so Click handlers already see it as True. A
     ' bound data source is updated only after the handlers have run.
     DataChanged = True
