@@ -208,7 +208,7 @@ Public Class VB6ColumnHeader : Inherits VB6ControlItemBase(Of VB6ColumnHeaders, 
             Dim result As Single = 0
             ' Widths are summed in Index order, not in display Position order, so reordered
             ' columns do not change the result.
-            For i As Integer = 0 To Index - 1
+            For i As Integer = 1 To Index - 1
                 result += Collection(i).Width
             Next
             Return result
