@@ -265,9 +265,11 @@ Public Class VB6Panel
                     [Object].Text = Date.Now.ToShortTimeString()
             End Select
 
-            ' This setter only ever sets GrayText and does not restore ForeColor itself.
+            ' This setter sets GrayText for an inactive key and otherwise restores the default ForeColor.
             If (Not keyEnabled) Then
                 [Object].ForeColor = Drawing.SystemColors.GrayText
+            Else
+                [Object].ResetForeColor()
             End If
 
             ' Called last, after m_Style and the text have been updated.
