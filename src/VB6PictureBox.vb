@@ -1103,7 +1103,7 @@ Partial Public Class VB6PictureBox
       ' point. It becomes Step2, which adds x1 and y1 to x2 and y2.
       options = (options And Not GraphicsOptions.Step) Or GraphicsOptions.Step2
     End If
-    Line(options, CurrentX, CurrentY, x2, y2, Nothing)
+    Line(options, CurrentX, CurrentY, x2, y2, If(color = &H80000000I, Nothing, CObj(color)))
   End Sub
 
   ' the Line method includes the code for the PSet method, too
@@ -1935,12 +1935,12 @@ Partial Public Class VB6PictureBox
 
   Private Sub AutomaticDragOver(ByVal e As DragEventArgs, ByVal state As DragOverConstants)
     ' make the code work only at run-time
-    If VB6Utils.IsDesignMode Then Exit Sub
+    If VB6Utils.IsDesignMode OrElse e.Data Is Nothing Then Exit Sub
     If e.Data.GetDataPresent(DataFormats.Bitmap, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
       ' the Ctrl key (8) requests a copy
-      If (e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0 Then
-        ' Move is the default. Copy is chosen only when Ctrl is held and the source allows
-        ' copying.
+      If ((e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0) OrElse (e.AllowedEffect And DragDropEffects.Move) = 0 Then
+        ' Move is the default. Copy is chosen when Ctrl is held and the source allows
+        ' copying, or when the source does not allow Move.
         e.Effect = DragDropEffects.Copy
       Else
         e.Effect = DragDropEffects.Move
