@@ -173,9 +173,9 @@ Partial Public Class VB6PictureClip
   Public ReadOnly Property CellWidth As Int16
     Get
       If (Picture Is Nothing) OrElse (Cols <= 0) Then Return 0
-      ' The / operator gives a Double, and CShort rounds half to even. For example, 100 px over
+      ' The \ operator divides as integers and truncates. For example, 100 px over
       ' 3 columns gives 33, and 10 px over 4 gives 2, so cells need not cover the whole picture.
-      Return CShort(Picture.Width / Cols)
+      Return CShort(Picture.Width \ Cols)
     End Get
   End Property
 
@@ -184,7 +184,7 @@ Partial Public Class VB6PictureClip
   Public ReadOnly Property CellHeight As Int16
     Get
       If (Picture Is Nothing) OrElse (Rows <= 0) Then Return 0
-      Return CShort(Picture.Height / Rows)
+      Return CShort(Picture.Height \ Rows)
     End Get
   End Property
 
