@@ -158,8 +158,8 @@ Public Class VB6SSTab
 
         ' add tabs
         Dim newTab As TabPage
-        For Each oldTab As TabPage In TabPages
-            newTab = sstab.CreateTabPage
+        For Each oldTab As TabPage In sstab.TabPages
+            newTab = CreateTabPage()
             newTab.Text = oldTab.Text
         Next
     End Sub
