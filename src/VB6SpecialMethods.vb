@@ -167,6 +167,7 @@ Public Module VB6SpecialMethods
 
 	Public Function IsTypeOf6(obj As Object, type As Type) As Boolean
 		' if obj is a variant, check wrapped object type instead
+		If obj Is Nothing Then Return False
 		Dim objtype As Type = obj.GetType()
 		If objtype Is GetType(VB6Variant) Then Return IsTypeOf6(CType(obj, VB6Variant).Value, type)
 		' handle special cases
@@ -260,7 +261,7 @@ Public Module VB6SpecialMethods
 						End If
 					End If
 					' it's an array assignment only if all items have the same type
-					If args(i).GetType IsNot args(0).GetType Then
+					If args(i) Is Nothing OrElse args(i).GetType IsNot args(0).GetType Then
 						isArrayAssignment = False
 						Exit For
 					End If
@@ -426,11 +427,11 @@ Public Module VB6SpecialMethods
 		Dim objType As Type = obj.GetType()
 		Dim defMember As MemberInfo = Nothing
 		' Results are cached per Type, including Nothing, so each type is inspected only once.
-		If Not DefaultMemberInfos.TryGetValue(objType, defMember) Then
+		If objType.FullName = "System.__ComObject" Then
+			Throw New ArgumentException("Default member discovery for System.__ComObject objects isn't supported.")
+		ElseIf Not DefaultMemberInfos.TryGetValue(objType, defMember) Then
 			defMember = GetDefaultMemberInfo(objType)
 			DefaultMemberInfos.Add(objType, defMember)
-		ElseIf objType.FullName = "System.__ComObject" Then
-			Throw New ArgumentException("Default member discovery for System.__ComObject objects isn't supported.")
 		End If
 		Return defMember
 	End Function
