@@ -144,6 +144,10 @@ Public Class VB6StatusBar
             End If
         Next
         If Not needTimer Then
+            If InnerTimer IsNot Nothing Then
+                InnerTimer.Enabled = False
+                InnerTimer.Dispose()
+            End If
             InnerTimer = Nothing
         ElseIf InnerTimer Is Nothing Then
             InnerTimer = New Timer
@@ -262,19 +266,19 @@ Public Class VB6StatusBar
                         TextPanel.TextAlign = ContentAlignment.MiddleLeft
                         TextPanel.AutoToolTip = False
 
-                        ' TextPanel is appended last. The sbrNormal branch relies on this when
-                        ' it removes the final item.
+                        ' TextPanel is appended last. The sbrNormal branch removes it by
+                        ' reference.
                         StatusStrip.Items.Add(TextPanel)
                     End If
                 Case MSComctlLib.SbarStyleConstants.sbrNormal
                     If panelVisible IsNot Nothing Then
-                        ' Removing the last item takes TextPanel out before the saved widths
-                        ' and visibilities are put back by position.
-                        StatusStrip.Items.RemoveAt(StatusStrip.Items.Count - 1)
+                        ' TextPanel is taken out before the saved widths and visibilities are
+                        ' put back by position.
+                        StatusStrip.Items.Remove(TextPanel)
                         Dim count As Integer = StatusStrip.Items.Count
                         If count > 0 Then
                             StatusStrip.Items(0).Width = savePanelWidth
-                            For i As Integer = 1 To StatusStrip.Items.Count - 1
+                            For i As Integer = 1 To Math.Min(count, panelVisible.Length) - 1
                                 Dim item As ToolStripItem = StatusStrip.Items(i)
                                 item.Visible = panelVisible(i)
                             Next
