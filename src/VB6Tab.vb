@@ -110,7 +110,7 @@ Public Class VB6Tab
          Return Collection.ParentControl.SelectedItem Is Me
       End Get
       Set(ByVal value As Boolean)
-         Collection.ParentControl.SelectedItem = Me
+         If value Then Collection.ParentControl.SelectedItem = Me
       End Set
    End Property
 
