@@ -221,9 +221,9 @@ Public Class VB6TextBox
                 Case Else
                     VB6Errors.InvalidPropertyValue(Nothing)
             End Select
-            ' Word wrap is on only with a vertical bar alone; with a horizontal bar, or both bars,
+            ' Word wrap is on with no bars or a vertical bar alone; with a horizontal bar, or both bars,
             ' lines stay unwrapped so horizontal scrolling has something to scroll.
-            WordWrap = (MyBase.ScrollBars = System.Windows.Forms.ScrollBars.Vertical)
+            WordWrap = (MyBase.ScrollBars = System.Windows.Forms.ScrollBars.None OrElse MyBase.ScrollBars = System.Windows.Forms.ScrollBars.Vertical)
         End Set
     End Property
 #End Region
@@ -863,10 +863,10 @@ Public Class VB6TextBox
 
     Private Sub AutomaticDragOver(e As DragEventArgs, state As DragOverConstants)
         If VB6Utils.IsDesignMode Then Return
-        If e.Data.GetDataPresent(DataFormats.Text, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
+        If e.Data IsNot Nothing AndAlso e.Data.GetDataPresent(DataFormats.Text, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
             ' Bit 8 of KeyState is the CTRL key: holding it copies when the source allows copying,
-            ' otherwise the text is moved.
-            If (e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0 Then
+            ' as does a source not allowing Move; otherwise the text is moved.
+            If ((e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0) OrElse (e.AllowedEffect And DragDropEffects.Move) = 0 Then
                 e.Effect = DragDropEffects.Copy
             Else
                 e.Effect = DragDropEffects.Move
