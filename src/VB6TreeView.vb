@@ -401,6 +401,10 @@ Public Class VB6TreeView
 		Dim node = Nodes.FindVB6Item(e.Node)
 		VB6TreeNodeEventDispatcher.Raise(Me, NameOf(Collapse), node)
 	End Sub
+	Protected Overrides Sub OnAfterCollapse(e As TreeViewEventArgs)
+		MyBase.OnAfterCollapse(e)
+		SetNodeImage(Nodes.FindVB6Item(e.Node))
+	End Sub
 
 	''' <include file="DocImg.xml" path="Doc/TreeView/TV_Expand/*"/>
 	Public Event Expand As VB6TreeNodeEventHandler
