@@ -330,9 +330,9 @@ Partial Public Class VB6UpDown
             Return m_Increment
         End Get
         Set(ByVal value As Integer)
-            ' Negative increments are rejected; the direction comes only from the Min and Max
-            ' order.
-            If value < 0 Then
+            ' Negative and zero increments are rejected; the direction comes only from the Min and
+            ' Max order.
+            If value <= 0 Then
                 VB6Errors.InvalidPropertyValue(Nothing)
             Else
                 m_Increment = value
@@ -404,7 +404,7 @@ Partial Public Class VB6UpDown
             ElseIf newValue Mod Me.Increment <> 0 Then
                 ' realign if not multiple of increment
                 Dim delta As Integer = newValue Mod Me.Increment
-                newValue = Functions.IIF((m_RealIncrement > 0), newValue + delta, newValue - delta)
+                newValue = Functions.IIF((m_RealIncrement > 0), newValue - delta, newValue + Me.Increment - delta)
             End If
             Me.Value = newValue
         End If
@@ -427,7 +427,7 @@ Partial Public Class VB6UpDown
             ElseIf newValue Mod Me.Increment <> 0 Then
                 ' realign if not multiple of increment
                 Dim delta As Integer = newValue Mod Me.Increment
-                newValue = Functions.IIF((m_RealIncrement > 0), newValue - delta, newValue + delta)
+                newValue = Functions.IIF((m_RealIncrement > 0), newValue + Me.Increment - delta, newValue - delta)
             End If
             Me.Value = newValue
         End If
