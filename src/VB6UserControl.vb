@@ -290,10 +290,10 @@ Partial Public Class VB6UserControl
 
         ' Raise the Show/Hide events only if the Visible state is actually changed.
         ' This check is IMPORTANT to avoid infinite cycles in the event invocation pipeline.
-        If Me.Visible = m_Visible Then Exit Sub
+        If MyBase.Visible = m_Visible Then Exit Sub
 
         ' Raise the custom Show/Hide events.
-        If Me.Visible Then
+        If MyBase.Visible Then
             ' Ambient.Container is refreshed on every Show, so it follows a reparented
             ' control. With no parent it keeps its previous value.
             If MyBase.Parent IsNot Nothing Then
@@ -306,7 +306,7 @@ Partial Public Class VB6UserControl
         End If
 
         ' Save the current value for the next time.
-        m_Visible = Me.Visible
+        m_Visible = MyBase.Visible
     End Sub
 
     ''' <summary>Gets or sets the name of the object.</summary>
@@ -803,8 +803,8 @@ Partial Public Class VB6UserControl
     Public Overloads Property Visible() As Boolean
         Get
             ' With InvisibleAtRuntime True, every read or write goes through
-            ' CheckVisibleIsSupported first. ClearGraphics also reads Visible through this
-            ' property.
+            ' CheckVisibleIsSupported first. ClearGraphics reads MyBase.Visible instead, through
+            ' SetRedrawFlag.
             CheckVisibleIsSupported()
             Return MyBase.Visible
         End Get
@@ -1494,13 +1494,13 @@ Partial Public Class VB6UserControl
     ' Enables/disables processing of the WM_PAINT message for this control
     Private Sub SetRedrawFlag(ByVal enabled As Boolean)
         ' only visible controls can redraw
-        If Not Me.Visible Then Exit Sub
+        If Not MyBase.Visible Then Exit Sub
 
         ' 11 = WM_SETREDRAW
         Dim msg As System.Windows.Forms.Message = System.Windows.Forms.Message.Create(Me.Handle, 11, Functions.IIF(enabled, New IntPtr(1), IntPtr.Zero), IntPtr.Zero)
         ' Sent straight to MyBase.WndProc so the message filter in this class's WndProc never
-        ' sees it. wParam 1 enables redrawing and 0 disables it. Me.Visible is read through
-        ' the VB6 Visible property, so CheckVisibleIsSupported runs here as well.
+        ' sees it. wParam 1 enables redrawing and 0 disables it. MyBase.Visible is read
+        ' directly, so CheckVisibleIsSupported does not run here.
         MyBase.WndProc(msg)
     End Sub
 
@@ -1762,7 +1762,7 @@ Partial Public Class VB6UserControl
 
         ' Starts at CurrentX, CurrentY. With Step, the end point is taken relative to that
         ' start through Step2.
-        Line(options, CurrentX, CurrentY, x2, y2, Nothing)
+        Line(options, CurrentX, CurrentY, x2, y2, If(color = Integer.MinValue, Nothing, CObj(color)))
     End Sub
 
     <VB6Annotation(GraphicMethod:=True)>
