@@ -91,7 +91,7 @@ Public Class VB6UserDocument
         Using g As Graphics = Me.CreateGraphics()
             ' The Graphics argument gives the bitmap the display's resolution. A client area with
             ' zero width or height makes this constructor throw.
-            Dim bmp As New Bitmap(ClientRectangle.Width, ClientRectangle.Height, g)
+            Using bmp As New Bitmap(ClientRectangle.Width, ClientRectangle.Height, g)
             Using bmpGraphics As Graphics = Graphics.FromImage(bmp)
                 ' CopyFromScreen works in screen coordinates, so the client origin is converted
                 ' with PointToScreen. A 300 by 200 client area becomes a 300 by 200 bitmap
@@ -104,6 +104,7 @@ Public Class VB6UserDocument
             ' at once, so each call ends its own print job.
             Printer6.PaintPicture(bmp, 0, 0, bmp.Width * Screen6.TwipsPerPixelX, bmp.Height * Screen6.TwipsPerPixelY, -32768, -32768, -32768, -32768, 0)
             Printer6.EndDoc()
+            End Using
         End Using
     End Sub ' (Sub) Outputs an image of the UserDocument to the Printer object.
 
