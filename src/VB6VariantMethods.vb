@@ -31,7 +31,7 @@ Public Module VB6VariantMethods
         If value Is Nothing Then
             Return True
         ElseIf TypeOf value Is VB6Variant Then
-            value = IsObject6(DirectCast(value, VB6Variant).Value)
+            Return IsObject6(DirectCast(value, VB6Variant).Value)
         End If
         If TypeOf value Is String OrElse _
            value.GetType.IsValueType Then
