@@ -133,15 +133,18 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
         MyBase.OnItemCheck(e)
         If ItemCheckHandlerIsRunning Then Exit Sub
         ItemCheckHandlerIsRunning = True
-        ' The new state is applied before ItemCheck is raised, so a handler that reads
-        ' Selected sees the value the user is choosing. An Indeterminate NewValue is applied
-        ' as unchecked.
-        SetItemChecked(e.Index, e.NewValue = CheckState.Checked)
-        ' A handler may change the item's check state. The next line copies whatever state it
-        ' leaves back into NewValue, so the base control does not undo the handler's choice.
-        VB6ByrefShortEventDispatcher.Raise(Me, "ItemCheck", CShort(e.Index))
-        e.NewValue = IIf(GetItemChecked(e.Index), CheckState.Checked, CheckState.Unchecked)
-        ItemCheckHandlerIsRunning = False
+        Try
+            ' The new state is applied before ItemCheck is raised, so a handler that reads
+            ' Selected sees the value the user is choosing. An Indeterminate NewValue is applied
+            ' as unchecked.
+            SetItemChecked(e.Index, e.NewValue = CheckState.Checked)
+            ' A handler may change the item's check state. The next line copies whatever state it
+            ' leaves back into NewValue, so the base control does not undo the handler's choice.
+            VB6ByrefShortEventDispatcher.Raise(Me, "ItemCheck", CShort(e.Index))
+            e.NewValue = IIf(GetItemChecked(e.Index), CheckState.Checked, CheckState.Unchecked)
+        Finally
+            ItemCheckHandlerIsRunning = False
+        End Try
     End Sub
     Private ItemCheckHandlerIsRunning As Boolean
 
@@ -373,8 +376,7 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
 
     ''' <summary>
     ''' Every selection change marks the control as changed, raises Click and, when a data
-    ''' source is bound, pushes the value to it. A mouse click that changes the selection also
-    ''' raises Click from OnMouseClick.
+    ''' source is bound, pushes the value to it. A mouse click on an item raises Click only here.
     ''' </summary>
     Protected Overrides Sub OnSelectedIndexChanged(ByVal e As System.EventArgs)
         MyBase.OnSelectedIndexChanged(e)
@@ -492,11 +494,6 @@ Public Class VB6WLCheckedList : Inherits CheckedListBox
 #Region "Click, DblClick, MouseDown, MouseUp, MouseMove events"
 
     Public Shadows Event Click As Events.VB6EventHandler
-
-    Protected Overrides Sub OnMouseClick(ByVal e As System.Windows.Forms.MouseEventArgs)
-        MyBase.OnMouseClick(e)
-        VB6EventDispatcher.Raise(Me, "Click")
-    End Sub
 
     Public Shadows Event DblClick As Events.VB6EventHandler
 
