@@ -296,6 +296,7 @@ Public Class VB6WLCommand
  Private Sub SetMaskColor()
   If UseMaskColor Then
    Dim bmp As Bitmap
+   Dim oldImage As Image = MyBase.BackgroundImage
    ' Only BackgroundImage is masked, never the state pictures set through Image. The default mask
    ' color is skipped. Each call makes a new bitmap from the current background, so transparency
    ' from earlier calls carries over.
@@ -303,9 +304,12 @@ Public Class VB6WLCommand
     bmp = New Bitmap(MyBase.BackgroundImage)
     bmp.MakeTransparent(MaskColor)
     MyBase.BackgroundImage = bmp
+    If m_MaskedBitmap IsNot Nothing AndAlso oldImage Is m_MaskedBitmap Then m_MaskedBitmap.Dispose()
+    m_MaskedBitmap = bmp
    End If
   End If
  End Sub
+ Private m_MaskedBitmap As Bitmap
 
  <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
  <Browsable(False)>
