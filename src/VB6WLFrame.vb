@@ -88,10 +88,10 @@ Public Class VB6WLFrame : Inherits GroupBox : Implements IVB6Control
 
     ' Method to change the border style according to current settings
     Private Sub SetBorderStyle()
-        ' The frame is drawn flat whenever it has a single border or a flat appearance.
-        ' FlatStyle.Standard is used only for a 3D appearance with no border, so changing
+        ' The frame is drawn flat whenever it has no border or a flat appearance.
+        ' FlatStyle.Standard is used only for a 3D appearance with a single border, so changing
         ' either property must call this method to keep both settings in effect.
-        If (m_BorderStyle = BorderStyleConstants.wlFixedSingle) OrElse (m_Appearance = AppearanceConstants.wlFlat) Then
+        If (m_BorderStyle = BorderStyleConstants.wlNone) OrElse (m_Appearance = AppearanceConstants.wlFlat) Then
             FlatStyle = FlatStyle.Flat
         Else
             FlatStyle = FlatStyle.Standard
