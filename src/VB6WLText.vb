@@ -163,12 +163,12 @@ Public Class VB6WLText
 
     ''' <summary>
     ''' Recomputes the base border from both legacy properties, so the Appearance and BorderStyle
-    ''' setters both call it. wlFixedSingle always gives a single border. Otherwise Appearance
+    ''' setters both call it. wlNone always gives no border. Otherwise Appearance
     ''' decides: wlFlat gives FixedSingle and wl3D gives Fixed3D.
     ''' </summary>
     Private Sub SetBorderStyle()
-        If BorderStyle = MSWLess.BorderStyleConstants.wlFixedSingle Then
-            MyBase.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        If BorderStyle = MSWLess.BorderStyleConstants.wlNone Then
+            MyBase.BorderStyle = System.Windows.Forms.BorderStyle.None
         Else
             If Appearance = MSWLess.AppearanceConstants.wlFlat Then
                 MyBase.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
@@ -239,11 +239,10 @@ Public Class VB6WLText
                 Case Else : VB6Errors.InvalidPropertyValue(Nothing)
             End Select
 
-            ' WordWrap is turned on only for vertical scroll bars. With wlHorizontal or wlBoth it
-            ' must be off, or a horizontal bar would have nothing to scroll. For example, wlBoth
-            ' gives WordWrap False and wlVertical gives True. wlNoScrollBars also leaves wrapping
-            ' off.
-            MyBase.WordWrap = MyBase.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+            ' WordWrap is turned on with no scroll bars or a vertical one. With wlHorizontal or
+            ' wlBoth it must be off, or a horizontal bar would have nothing to scroll. For example,
+            ' wlBoth gives WordWrap False and wlVertical gives True.
+            MyBase.WordWrap = MyBase.ScrollBars = System.Windows.Forms.ScrollBars.None OrElse MyBase.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         End Set
     End Property
 
@@ -880,11 +879,11 @@ Public Class VB6WLText
         If VB6Utils.IsDesignMode Then Return
 
         '---- check for text
-        If e.Data.GetDataPresent(DataFormats.Text, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
-            ' KeyState bit 8 is the Ctrl key. Ctrl with Copy allowed gives Copy, and every other
-            ' case gives Move. For example, a plain drag from a source allowing Copy and Move is a
-            ' Move.
-            If (e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0 Then
+        If e.Data IsNot Nothing AndAlso e.Data.GetDataPresent(DataFormats.Text, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
+            ' KeyState bit 8 is the Ctrl key. Ctrl with Copy allowed, or a source not allowing
+            ' Move, gives Copy, and every other case gives Move. For example, a plain drag from a
+            ' source allowing Copy and Move is a Move.
+            If ((e.KeyState And 8) <> 0 AndAlso (e.AllowedEffect And DragDropEffects.Copy) <> 0) OrElse (e.AllowedEffect And DragDropEffects.Move) = 0 Then
                 e.Effect = DragDropEffects.Copy
             Else
                 e.Effect = DragDropEffects.Move
