@@ -68,8 +68,7 @@ Public Class VB6WebBrowser
             ' the COM document object, not the HtmlDocument wrapper of the base Document
             ' property.
             Dim axType As System.Type = ActiveXInstance.GetType()
-            Dim prop As System.Reflection.PropertyInfo = axType.GetProperty("Document")
-            Return prop.GetValue(ActiveXInstance, Nothing)
+            Return axType.InvokeMember("Document", System.Reflection.BindingFlags.GetProperty, Nothing, ActiveXInstance, Nothing)
         End Get
     End Property
 
@@ -123,6 +122,7 @@ Public Class VB6WebBrowser
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public ReadOnly Property LocationURL() As String
         Get
+            If Url Is Nothing Then Return String.Empty
             Return Url.ToString()
         End Get
     End Property
