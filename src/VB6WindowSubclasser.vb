@@ -42,7 +42,7 @@ Public Class VB6WindowSubclasser
         CurrentMessage = m
         Try
             ' Pass the message to the callback
-            m.Result = New IntPtr(ProcessMessage(m.HWnd.ToInt32(), m.Msg, m.WParam.ToInt32, m.LParam.ToInt32()))
+            m.Result = New IntPtr(ProcessMessage(m.HWnd.ToInt32(), m.Msg, CInt((m.WParam.ToInt64() << 32) >> 32), CInt((m.LParam.ToInt64() << 32) >> 32)))
         Finally
             CurrentMessage = outer
         End Try
