@@ -423,7 +423,13 @@ Public Module VBMigrationStudio_SupportMethods
     Public Function BitmapToIcon6(ByVal bmp As Bitmap) As Icon
         If bmp Is Nothing Then Return Nothing
         Dim getHicon As IntPtr = bmp.GetHicon()
-        Return Icon.FromHandle(getHicon)
+        Try
+            Using tmpIcon As Icon = Icon.FromHandle(getHicon)
+                Return CType(tmpIcon.Clone(), Icon)
+            End Using
+        Finally
+            APIWrappers.DestroyIconHandle(getHicon)
+        End Try
     End Function
     Public Function IconToBitmap6(ByVal icon As Icon) As Bitmap
         If icon Is Nothing Then Return Nothing
