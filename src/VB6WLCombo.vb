@@ -822,12 +822,13 @@ Public Class VB6WLCombo
 
     ''' <summary>
     ''' No effect is set unless text is offered and Copy or Move is allowed. Copy is chosen when
-    ''' key-state bit &amp;H8 is set and the source allows copying; otherwise the effect is Move.
+    ''' key-state bit &amp;H8 is set and the source allows copying, or when the source does not
+    ''' allow Move; otherwise the effect is Move.
     ''' </summary>
     Private Sub AutomaticDragOver(ByVal e As System.Windows.Forms.DragEventArgs, ByVal state As VBRUN.DragOverConstants)
-        If VB6Utils.IsDesignMode Then Exit Sub
+        If VB6Utils.IsDesignMode OrElse e.Data Is Nothing Then Exit Sub
         If e.Data.GetDataPresent(DataFormats.Text, True) AndAlso (e.AllowedEffect And (DragDropEffects.Copy Or DragDropEffects.Move)) <> 0 Then
-            If ((e.KeyState And &H8) <> 0) AndAlso ((e.AllowedEffect And DragDropEffects.Copy) <> 0) Then
+            If (((e.KeyState And &H8) <> 0) AndAlso ((e.AllowedEffect And DragDropEffects.Copy) <> 0)) OrElse (e.AllowedEffect And DragDropEffects.Move) = 0 Then
                 e.Effect = System.Windows.Forms.DragDropEffects.Copy
             Else
                 e.Effect = System.Windows.Forms.DragDropEffects.Move
