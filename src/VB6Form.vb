@@ -1278,7 +1278,7 @@ Public Partial Class VB6Form
             options = (options And Not VBRUN.GraphicsOptions.Step) Or VBRUN.GraphicsOptions.Step2
         End If
         ' delegate to the 5-arguments overload
-        Call Line(options, CurrentX, CurrentY, x2, y2, Nothing)
+        Call Line(options, CurrentX, CurrentY, x2, y2, If(color = Integer.MinValue, Nothing, CObj(color)))
     End Sub
 
     <VB6Annotation(GraphicMethod:=True)>
@@ -1531,7 +1531,7 @@ Public Partial Class VB6Form
     Public Sub PrintForm()
         Using gr As Graphics = CreateGraphics()
             Dim formRect As Rectangle = ClientRectangle
-            Dim bmp As New Bitmap(formRect.Width, formRect.Height, gr)
+            Using bmp As New Bitmap(formRect.Width, formRect.Height, gr)
             Using gr2 As Graphics = Graphics.FromImage(bmp)
                 ' The image is copied from the screen, so the form must be on screen, and
                 ' anything covering it is printed as well.
@@ -1539,6 +1539,7 @@ Public Partial Class VB6Form
             End Using
             Printer6.PaintPicture(bmp, 0, 0, bmp.Width * Screen6.TwipsPerPixelX, bmp.Height * Screen6.TwipsPerPixelY, -32768, -32768, -32768, -32768, 0)
             Printer6.EndDoc()
+            End Using
         End Using
     End Sub
 
