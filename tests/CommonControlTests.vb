@@ -51,6 +51,8 @@ Public Class CommonControlTests
             lv.View = MSComctlLib.ListViewConstants.lvwReport
             lv.ColumnHeaders.Add(, "name", "Name")
             lv.ColumnHeaders.Add(, "age", "Age")
+            Assert.Equal(0F, lv.ColumnHeaders(1).Left)
+            Assert.Equal(lv.ColumnHeaders(1).Width, lv.ColumnHeaders(2).Left)
             Dim ann As VB6ListItem = lv.ListItems.Add(, "ann", "Ann")
             ann.SubItems(1) = "30"
             lv.ListItems.Add(1, "bob", "Bob")

@@ -74,7 +74,10 @@ Public Class ControlTests
             lst.ListIndex = 1
             Assert.Equal("b", lst.Text)
             Assert.NotEqual(0, LanguageTests.ErrorNumber(Sub() lst.ListIndex = 5))
+            Dim clicks As Integer = 0
+            AddHandler lst.Click, Sub() clicks += 1
             lst.RemoveItem(0)
+            Assert.Equal(0, clicks)
             Assert.Equal(1, lst.ListCount)
             Assert.Equal(42, lst.ItemData(0))
         End Using
@@ -144,6 +147,14 @@ Public Class ControlTests
             Assert.True(CType(img, Control).Visible)
             Assert.Equal(New Size(30, 20), img.Size)
         End Using
+        ' Hidden before its form shows, a label stays hidden.
+        Using frm As New VB6Form()
+            Dim lbl As New VB6Label()
+            frm.Controls.Add(lbl)
+            lbl.Visible = False
+            CType(frm, Form).Show()
+            Assert.False(CType(lbl, Control).Visible)
+        End Using
     End Sub
 
     <Fact>
@@ -180,7 +191,7 @@ Public Class ControlTests
             driveList.Drive = folder
             Assert.NotEqual("", driveList.Drive)
             Assert.StartsWith(driveList.Drive.Split(" "c)(0), folder.ToLower())
-            dirList.Path = folder
+            dirList.Path = folder & "[1]"
             Assert.Equal(folder, dirList.List(-1))
             Assert.Equal(1, dirList.ListCount)
             Assert.True(dirList.List(0).EndsWith("inner"))
@@ -193,6 +204,9 @@ Public Class ControlTests
             fileList.Pattern = "*.txt"
             Assert.Equal(1, fileList.ListCount)
             Assert.Equal("one.txt", fileList.List(0))
+            fileList.FileName = "one.txt"
+            Assert.Equal(1, fileList.ListCount)
+            Assert.Equal(0, fileList.ListIndex)
         End Using
     End Sub
 
@@ -228,6 +242,10 @@ Public Class ControlTests
             AddHandler wlList.ItemCheck, Sub(ByRef item As Short) checkedItems.Add(item)
             wlList.SetItemChecked(1, True)
             Assert.Equal({1S}, checkedItems.ToArray())
+            Dim listClicks As Integer = 0
+            AddHandler wlList.Click, Sub() listClicks += 1
+            ClickAt(wlList, 30, 5)
+            Assert.Equal(1, listClicks)
 
             Dim clicks As Integer = 0
             AddHandler wlCommand.Click, Sub() clicks += 1

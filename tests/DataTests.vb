@@ -159,6 +159,14 @@ Public Class DataTests
             combo.SelectedIndex = 1
             Assert.Equal("Bob", combo.Text)
             Assert.Equal("2", combo.BoundText)
+            combo.Text = "Nobody"
+            Assert.Equal("", combo.BoundText)
+            ' Fields named after the row source take effect at once.
+            Dim combo2 As New VB6DataCombo()
+            frm.Controls.Add(combo2)
+            combo2.RowSource = adodc
+            combo2.ListField = "name"
+            Assert.Equal(2, combo2.Items.Count)
         End Using
     End Sub
 

@@ -214,6 +214,11 @@ Public Class FormTests
             Assert.Equal(711, LanguageTests.ErrorNumber(Sub() frm.Controls6.Add("No.Such", "x")))
             frm.Controls6.Remove("cmdNew")
             Assert.Equal(before, frm.Controls6.Count)
+            ' A container is removed with what it holds.
+            Dim fra As Control = CType(frm.Controls6.Add("VB.Frame", "fraNew"), Control)
+            frm.Controls6.Add("VB.Label", "lblNew", fra)
+            frm.Controls6.Remove("fraNew")
+            Assert.Null(fra.Parent)
             Dim tmr As Object = frm.Controls6.Add("VB.Timer", "tmrNew")
             Assert.IsType(Of VB6Timer)(tmr)
             Assert.Same(tmr, frm.Controls6("tmrNew"))

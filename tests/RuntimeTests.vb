@@ -164,6 +164,8 @@ Public Class RuntimeTests
         Assert.IsType(Of Greeter)(obj)
         Assert.Equal("Hello, Ann", InvokeMethod6(obj, "Greet", "Ann"))
         Assert.True(IsTypeOf6(obj, GetType(Greeter)))
+        Assert.False(IsTypeOf6(Nothing, GetType(Greeter)))
+        Assert.True(IsObject6(New VB6Variant(obj)))
     End Sub
 
     <Fact>
@@ -200,6 +202,7 @@ Public Class RuntimeTests
     <Fact>
     Public Sub FileSystemObjectOnATemporaryFolder()
         Dim fso As New VB6FileSystemObject()
+        Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), fso.GetTempName())))
         Dim folder As String = TempFolder()
         Dim sub1 As VB6Folder = fso.CreateFolder(Path.Combine(folder, "sub"))
         Assert.Equal(58, LanguageTests.ErrorNumber(Sub() fso.CreateFolder(sub1.Path)))

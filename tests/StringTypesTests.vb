@@ -10,6 +10,7 @@ Public Class StringTypesTests
         Assert.Equal("abcde", CStr(fs))
         fs.ValueAsciiZ = "xy"
         Assert.Equal("xy" & New String(ControlChars.NullChar, 3), fs.Value)
+        Assert.Equal("xy", fs.ValueAsciiZ)
         Assert.Equal("ab" & ControlChars.NullChar & ControlChars.NullChar, VB6FixedString.MakeAsciiZ("ab  ", 4))
     End Sub
 
