@@ -466,7 +466,8 @@ Public Class VB6CheckedListBox
    ''' This function manages VB data-binding among its others tasks.
    ''' </remarks>
    Protected Overrides Sub OnSelectedIndexChanged(ByVal e As System.EventArgs)
-      ' Fires for any selection change, including one made through ListIndex from code.
+      ' Fires for any selection change, including one made through ListIndex from code, and for
+      ' every mouse click on an item, so a click raises Click only here.
       ' DataChanged is set and Click raised before the data source is asked to update.
       MyBase.OnSelectedIndexChanged(e)
       'manage data-binding
@@ -736,10 +737,6 @@ Public Class VB6CheckedListBox
    End Property
 
    Public Shadows Event Click As VB6EventHandler
-   Protected Overrides Sub OnMouseClick(ByVal e As System.Windows.Forms.MouseEventArgs)
-      MyBase.OnMouseClick(e)
-      VB6EventDispatcher.Raise(Me, "Click")
-   End Sub
 
    Public Event DblClick As VB6EventHandler
    Protected Overrides Sub OnMouseDoubleClick(ByVal e As System.Windows.Forms.MouseEventArgs)
