@@ -349,11 +349,15 @@ Public Class VB6CommandButton
       ' The transparency is applied to a new Bitmap built from the background image, which then
       ' replaces it as BackgroundImage. Only BackgroundImage is touched here, never the Image
       ' set by SetControlImage.
+      Dim oldImage As Image = MyBase.BackgroundImage
       Dim Bitmap As New Bitmap(MyBase.BackgroundImage)
       Bitmap.MakeTransparent(MaskColor)
       MyBase.BackgroundImage = Bitmap
+      If m_MaskedBitmap IsNot Nothing AndAlso oldImage Is m_MaskedBitmap Then m_MaskedBitmap.Dispose()
+      m_MaskedBitmap = Bitmap
     End If
   End Sub
+  Private m_MaskedBitmap As Bitmap
 
   ''' <summary>Shows the button's contents.</summary>
   <Browsable(False)> _
