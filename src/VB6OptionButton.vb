@@ -326,13 +326,17 @@ Public Class VB6OptionButton
             If Not Me.MaskColor.Equals(Transparent_Color) Then
                 Dim BT As Drawing.Bitmap
                 If MyBase.BackgroundImage IsNot Nothing Then
+                    Dim oldImage As Drawing.Image = MyBase.BackgroundImage
                     BT = New Drawing.Bitmap(MyBase.BackgroundImage)
                     BT.MakeTransparent(Me.MaskColor)
                     MyBase.BackgroundImage = BT
+                    If m_MaskedBitmap IsNot Nothing AndAlso oldImage Is m_MaskedBitmap Then m_MaskedBitmap.Dispose()
+                    m_MaskedBitmap = BT
                 End If
             End If
         End If
     End Sub
+    Private m_MaskedBitmap As Drawing.Bitmap
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
