@@ -484,12 +484,16 @@ Public Class VB6WLOption
       ' a copy is made and assigned, and the image object that was assigned before is not
       ' modified.
       If Not MaskColor.Equals(Transparent_Color) AndAlso Not Me.BackgroundImage Is Nothing Then
+        Dim oldImage As Image = Me.BackgroundImage
         Dim btmp As New Bitmap(Me.BackgroundImage)
         btmp.MakeTransparent(MaskColor)
         Me.BackgroundImage = btmp
+        If m_MaskedBitmap IsNot Nothing AndAlso oldImage Is m_MaskedBitmap Then m_MaskedBitmap.Dispose()
+        m_MaskedBitmap = btmp
       End If
     End If
   End Sub
+  Private m_MaskedBitmap As Bitmap
 
   ' Caption
 
