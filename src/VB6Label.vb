@@ -273,11 +273,12 @@ Public Class VB6Label
         ' so a shown transparent label paints over its parent's background. This step must
         ' stay after SetBackgroundColor in the BackStyle setter.
         If isShown AndAlso BackStyle = VB6BackStyleConstants.Transparent Then MyBase.BackColor = Drawing.Color.Transparent
-        ' Work is done only when the base visibility actually changes. The container's
-        ' TransparentControls is then reset to Nothing, because the set of hidden transparent
-        ' labels has changed.
-        If MyBase.Visible <> isShown Then
-            MyBase.Visible = isShown
+        ' The base getter reads False while the parent is hidden, so the value is always
+        ' assigned. When the base visibility changes, the container's TransparentControls is
+        ' reset to Nothing, because the set of hidden transparent labels has changed.
+        Dim changed = MyBase.Visible <> isShown
+        MyBase.Visible = isShown
+        If changed Then
             ' A container that does not implement IVB6ControlContainer gives Nothing here, and
             ' the reset is skipped.
             Dim parentContainer As IVB6ControlContainer = TryCast(Me.Container, IVB6ControlContainer)
