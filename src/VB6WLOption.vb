@@ -5,7 +5,6 @@ Imports System.ComponentModel
 Imports System.Linq
 Imports System.Drawing
 
-Imports WinNative = System.Windows.Forms
 Imports System.Windows.Forms
 
 ''' <summary>
@@ -16,7 +15,7 @@ Imports System.Windows.Forms
 <DefaultEvent("Click")> _
 <VB6Object("MSWLess.WLOption", DefaultMember:="Value")> _
 Public Class VB6WLOption
-  Inherits WinNative.RadioButton
+  Inherits System.Windows.Forms.RadioButton
   Implements IVB6Control
 
   ''' <summary>
@@ -229,9 +228,9 @@ Public Class VB6WLOption
     ' Acts only when this option has just become checked. Unchecking leaves every tab stop as it
     ' was.
     If Not Value Then Return
-    Dim containerCtrl As WinNative.Control = TryCast(Container, WinNative.Control)
+    Dim containerCtrl As System.Windows.Forms.Control = TryCast(Container, System.Windows.Forms.Control)
     If containerCtrl IsNot Nothing AndAlso containerCtrl.HasChildren Then
-      For Each ctl As WinNative.Control In containerCtrl.Controls
+      For Each ctl As System.Windows.Forms.Control In containerCtrl.Controls
         Dim opt As VB6WLOption = TryCast(ctl, VB6WLOption)
         ' Scope is the direct children of Container with an equal Group. Options of other groups
         ' in the same container keep their TabStop. Example: three options of group "A", second
@@ -253,7 +252,7 @@ Public Class VB6WLOption
     ' checked option with both DisabledPicture and DownPicture shows DisabledPicture. A missing
     ' specialised picture falls back to Picture, which may itself be Nothing.
     If Me.Style = MSWLess.StyleConstants.wlStandard Then
-      MyBase.Appearance = WinNative.Appearance.Normal
+      MyBase.Appearance = System.Windows.Forms.Appearance.Normal
       ' no image
       MyBase.Image = Nothing
       If Alignment <> MSWLess.AlignmentConstants.wlRight Then
@@ -262,7 +261,7 @@ Public Class VB6WLOption
         MyBase.TextAlign = ContentAlignment.MiddleRight
       End If
     Else
-      MyBase.Appearance = WinNative.Appearance.Button
+      MyBase.Appearance = System.Windows.Forms.Appearance.Button
       ' image alignment
       MyBase.ImageAlign = ContentAlignment.MiddleCenter
       ' caption alignment
@@ -328,7 +327,7 @@ Public Class VB6WLOption
   ''' Clears every other checked option with the same Group in the same container.
   ''' </summary>
   Private Sub UncheckGroup()
-      For Each ctl As WinNative.Control In MyBase.Parent.Controls
+      For Each ctl As System.Windows.Forms.Control In MyBase.Parent.Controls
         If Not ctl Is Me AndAlso TypeOf ctl Is VB6WLOption Then
           Dim def As VB6WLOption = DirectCast(ctl, VB6WLOption)
           If (def.Group = Me.Group) AndAlso def.Checked Then
@@ -517,7 +516,7 @@ Public Class VB6WLOption
     End Get
     Set(ByVal value As Boolean)
       ' Maps the Boolean onto Yes or No only. A base value of Inherit reads back as False.
-      MyBase.RightToLeft = Functions.IIF(Of WinNative.RightToLeft)(value, WinNative.RightToLeft.Yes, WinNative.RightToLeft.No)
+      MyBase.RightToLeft = Functions.IIF(Of System.Windows.Forms.RightToLeft)(value, System.Windows.Forms.RightToLeft.Yes, System.Windows.Forms.RightToLeft.No)
     End Set
   End Property
 
