@@ -183,7 +183,6 @@ Public Class VB6ControlArray(Of T As IVB6Component)
 
         If TypeOf ctrl Is ISupportInitialize Then CType(ctrl, ISupportInitialize).EndInit()
 
-        Dim vb6LWControl As VB6LightweightControl = TryCast(ctrl, VB6LightweightControl)
         ' Lightweight controls are painted by their container, which must repaint to show the new
         ' element.
         If TypeOf ctrl Is VB6LightweightControl Then CType(Me.Parent, IVB6ControlContainer).Invalidate()
