@@ -195,9 +195,6 @@ Public Class VB6CheckBox
 
 #Region "SetMaskColor()"
 
-    ' The masked copy of the background image most recently built by SetMaskColor.
-    Private m_MaskedBitmap As Bitmap
-
     ''' <summary>
     ''' Runs on every MaskColor or UseMaskColor assignment. It does nothing unless UseMaskColor
     ''' is True, MaskColor differs from the default and a BackgroundImage is set.
@@ -205,7 +202,6 @@ Public Class VB6CheckBox
     Private Sub SetMaskColor()
 
         ' set masked color only if required
-        Dim previous As Bitmap = m_MaskedBitmap
         If UseMaskColor Then
             ' set mask color
             Dim bitmap As Bitmap
@@ -213,16 +209,16 @@ Public Class VB6CheckBox
                 ' Works on a new Bitmap built from the background image, so MakeTransparent
                 ' never alters the image object the caller assigned. The masked copy then
                 ' replaces BackgroundImage.
+                Dim oldImage As Image = MyBase.BackgroundImage
                 bitmap = New Bitmap(MyBase.BackgroundImage)
                 bitmap.MakeTransparent(MaskColor)
-                Dim replacesPrevious As Boolean = previous IsNot Nothing AndAlso previous Is MyBase.BackgroundImage
                 MyBase.BackgroundImage = bitmap
+                If m_MaskedBitmap IsNot Nothing AndAlso oldImage Is m_MaskedBitmap Then m_MaskedBitmap.Dispose()
                 m_MaskedBitmap = bitmap
-                ' the masked copy built earlier by this control is no longer shown
-                If replacesPrevious Then previous.Dispose()
             End If
         End If
     End Sub
+    Private m_MaskedBitmap As Bitmap
 
 #End Region ' SetMaskColor()
 
