@@ -151,7 +151,7 @@ Public Class VB6Array(Of T)
     Public Sub Dispose() Implements IDisposable.Dispose
         ' The check is on T itself, so elements are not visited when T does not implement
         ' IDisposable, even if their runtime type does.
-        If GetType(IDisposable).IsAssignableFrom(GetType(T)) Then
+        If Me.Items IsNot Nothing AndAlso GetType(IDisposable).IsAssignableFrom(GetType(T)) Then
             For Each item As T In Me.Items
                 VB6SpecialMethods.SetNothing6(item)
             Next
@@ -193,7 +193,7 @@ Public Class VB6Array(Of T)
     ''' Clear the array contents.
     ''' </summary>
     Public Sub Clear() Implements IVB6Array.Clear
-        System.Array.Clear(Me.items, 0, Me.items.Length)
+        If Me.Items IsNot Nothing Then System.Array.Clear(Me.items, 0, Me.items.Length)
     End Sub
 
     ''' <summary>
@@ -232,7 +232,11 @@ Public Class VB6Array(Of T)
     ''' Same as VB ReDim Preserve operator.
     ''' </summary>
     Public Sub ReDimPreserve(ByVal ParamArray bounds() As Int32)
-        If (bounds.Length \ 2) <> Rank Then
+        ' An array with no bounds yet has nothing to keep, as in VB6.
+        If Rank = 0 Then
+            Me.ReDim(bounds)
+            Return
+        ElseIf (bounds.Length \ 2) <> Rank Then
             Err.Raise(9)
         End If
         ' The clone keeps the old content because ReDim replaces Items; Copy then restores the
