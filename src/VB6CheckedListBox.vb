@@ -256,7 +256,7 @@ Public Class VB6CheckedListBox
    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
    Public ReadOnly Property SelCount() As Integer
       Get
-         Return MyBase.SelectedItems.Count
+         Return MyBase.CheckedItems.Count
       End Get
    End Property
 
