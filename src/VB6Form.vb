@@ -561,8 +561,8 @@ Public Partial Class VB6Form
         ' and passed to the base only when a border exists.
         If FormBorderStyle <> newStyle Then
             FormBorderStyle = newStyle
-            If newStyle <> Windows.Forms.FormBorderStyle.None Then MyBase.ControlBox = ControlBox
         End If
+        If newStyle <> Windows.Forms.FormBorderStyle.None Then MyBase.ControlBox = ControlBox
     End Sub
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
@@ -2070,7 +2070,7 @@ Public Partial Class VB6Form
 
         ' force removing the form if hidden
         ' (done here to prevent doing it twice in case of MDI child forms)
-        If VB6Methods.Forms6 IsNot Nothing AndAlso VB6Methods.Forms6.LoadedForms.Contains(Me) Then
+        If Not Visible AndAlso VB6Methods.Forms6 IsNot Nothing AndAlso VB6Methods.Forms6.LoadedForms.Contains(Me) Then
             VB6Methods.Forms6.LoadedForms.Remove(Me)
         End If
     End Sub

@@ -30,9 +30,11 @@ Public Class FormTests
         RuntimeTests.StartLibrary()
         Dim frm As New EventForm()
         frm.Caption = "Events"
+        frm.ControlBox = False
         CType(frm, Form).Show()
         Assert.Equal("Load", frm.Log(0))
         Assert.Equal("Events", frm.Text)
+        Assert.False(CType(frm, Form).ControlBox)
         Unload6(frm)
         Assert.True(frm.Log.Contains("QueryUnload 1"))
         Assert.False(frm.Log.Contains("Unload"))

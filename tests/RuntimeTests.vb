@@ -56,6 +56,15 @@ Public Class RuntimeTests
         Assert.Equal(before + 1, Forms6.Count)
         Unload6(frm)
         Assert.Equal(before, Forms6.Count)
+        ' A form keeps its place in load order when it shows.
+        Dim first As New VB6Form(), second As New VB6Form()
+        Load6(first)
+        Load6(second)
+        CType(first, Form).Show()
+        Dim loaded As List(Of Form) = Forms6.Cast(Of Form)().ToList()
+        Assert.True(loaded.IndexOf(first) < loaded.IndexOf(second))
+        Unload6(first)
+        Unload6(second)
     End Sub
 
     ''' <summary>
@@ -166,6 +175,10 @@ Public Class RuntimeTests
         Assert.True(IsTypeOf6(obj, GetType(Greeter)))
         Assert.False(IsTypeOf6(Nothing, GetType(Greeter)))
         Assert.True(IsObject6(New VB6Variant(obj)))
+        ' A value reaches an empty element of an array held as an object.
+        Dim names As Object = New VB6Array(Of String)(1, 3)
+        SetDefaultMember6(names, 2, 5)
+        Assert.Equal("5", names(2))
     End Sub
 
     <Fact>
