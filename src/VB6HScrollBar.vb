@@ -204,10 +204,10 @@ Public Class VB6HScrollBar : Inherits HScrollBar
             ' The flag must be set before Value is assigned, because that assignment reaches
             ' OnValueChanged, which checks the flag.
             isScrolling = True
-            Me.Value = CShort(e.NewValue)
+            MyBase.Value = e.NewValue
             VB6EventDispatcher.Raise(Me, "Scroll")
             isScrolling = False
-        ElseIf e.Type = ScrollEventType.ThumbPosition AndAlso Me.Value = e.NewValue Then
+        ElseIf e.Type = ScrollEventType.ThumbPosition AndAlso MyBase.Value = e.NewValue Then
             ' Released where dragging left it, the value doesn't change again.
             VB6EventDispatcher.Raise(Me, "Change")
         End If

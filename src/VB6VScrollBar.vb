@@ -268,13 +268,13 @@ Public Class VB6VScrollBar
          ' While this flag is set, the ValueChanged raised by the next line does not raise Change, so
          ' this value change raises Scroll and not Change.
          isScrolling = True
-         Value = e.NewValue
+         MyBase.Value = e.NewValue
          ' Work-around VB6 ValueChanged event break to match expected VB6 behavior.
          VB6EventDispatcher.Raise(Me, "Scroll")
          ' The flag is cleared only after the Scroll handlers return, so value changes those handlers
          ' make also skip Change.
          isScrolling = False
-      ElseIf e.Type = Ctls.ScrollEventType.ThumbPosition AndAlso Value = e.NewValue Then
+      ElseIf e.Type = Ctls.ScrollEventType.ThumbPosition AndAlso MyBase.Value = e.NewValue Then
          ' Released where dragging left it, the value doesn't change again.
          VB6EventDispatcher.Raise(Me, "Change")
       End If

@@ -524,12 +524,12 @@ Public Class VB6WLHScroll : Inherits HScrollBar : Implements IVB6Control
             isScrolling = True
 
             'for the .NET HScrollBar, the Scroll event is raised before updating the Value property
-            Value = CShort(e.NewValue)
+            MyBase.Value = e.NewValue
 
             ' Scroll is raised after the assignment, so its handlers already read the new Value.
             VB6EventDispatcher.Raise(Me, "Scroll")
             isScrolling = False
-        ElseIf e.Type = ScrollEventType.ThumbPosition AndAlso Value = e.NewValue Then
+        ElseIf e.Type = ScrollEventType.ThumbPosition AndAlso MyBase.Value = e.NewValue Then
             ' Released where dragging left it, the value doesn't change again.
             VB6EventDispatcher.Raise(Me, "Change")
         End If

@@ -80,6 +80,15 @@ Public Class ControlTests
             Assert.Equal(0, clicks)
             Assert.Equal(1, lst.ListCount)
             Assert.Equal(42, lst.ItemData(0))
+            ' A list of check boxes counts its checked items as selected.
+            Dim checks As New VB6CheckedListBox()
+            frm.Controls.Add(checks)
+            checks.AddItem("x")
+            checks.AddItem("y")
+            checks.AddItem("z")
+            checks.Selected(0) = True
+            checks.Selected(2) = True
+            Assert.Equal(2, checks.SelCount)
         End Using
     End Sub
 
@@ -117,7 +126,41 @@ Public Class ControlTests
             SendMessage(bar, &H202, IntPtr.Zero, New IntPtr((8 << 16) Or 100))
             Assert.True(bar.Value > 10S)
             Assert.Equal(1, changes)
+            ' With Min above Max, a short drag from Min's end reads a value near Min, in Scroll
+            ' too, and Change comes with the release alone; so for a vertical bar.
+            bar.Min = 20
+            bar.Max = 10
+            bar.Value = 20
+            Dim seen As New List(Of Short)
+            AddHandler bar.Scroll, Sub() seen.Add(bar.Value)
+            changes = 0
+            DragThumb(bar, New Point(22, 8), New Point(60, 8))
+            Assert.Equal(0, changes)
+            Assert.Equal(bar.Value, seen.Last())
+            Assert.InRange(bar.Value, 16S, 19S)
+            Dim vbar As New VB6VScrollBar()
+            frm.Controls.Add(vbar)
+            CType(vbar, Control).Size = New Size(17, 200)
+            vbar.Min = 20
+            vbar.Max = 10
+            vbar.Value = 20
+            Dim vseen As New List(Of Short)
+            AddHandler vbar.Scroll, Sub() vseen.Add(vbar.Value)
+            AddHandler vbar.Change, Sub() changes += 1
+            DragThumb(vbar, New Point(8, 22), New Point(8, 60))
+            Assert.Equal(0, changes)
+            Assert.Equal(vbar.Value, vseen.Last())
+            Assert.InRange(vbar.Value, 16S, 19S)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Presses the left mouse button on a bar's thumb and drags it to another point.
+    ''' </summary>
+    Friend Shared Sub DragThumb(ByVal bar As Control, ByVal from As Point, ByVal [to] As Point)
+        SendMessage(bar, &H200, IntPtr.Zero, New IntPtr((from.Y << 16) Or from.X))
+        SendMessage(bar, &H201, New IntPtr(1), New IntPtr((from.Y << 16) Or from.X))
+        SendMessage(bar, &H200, New IntPtr(1), New IntPtr(([to].Y << 16) Or [to].X))
     End Sub
 
     ''' <summary>
@@ -274,6 +317,17 @@ Public Class ControlTests
             ClickAt(wlScroll, 195, 8)
             Assert.Equal(1S, CShort(wlScroll.Value))
             Assert.Equal({"Change"}, scrollEvents)
+            ' With Min above Max, a short drag from Min's end reads a value near Min.
+            wlScroll.Min = 20
+            wlScroll.Max = 10
+            wlScroll.Value = 20
+            Dim seen As New List(Of Short)
+            AddHandler wlScroll.Scroll, Sub() seen.Add(wlScroll.Value)
+            scrollEvents.Clear()
+            DragThumb(wlScroll, New Point(22, 8), New Point(60, 8))
+            Assert.DoesNotContain("Change", scrollEvents)
+            Assert.Equal(wlScroll.Value, seen.Last())
+            Assert.InRange(wlScroll.Value, 16S, 19S)
         End Using
     End Sub
 
@@ -295,6 +349,11 @@ Public Class ControlTests
             shape.EndInit()
             shape.Refresh()
             Assert.Equal(ToOleColor6(Color.Red), frm.Point(20, 20))
+            ' A transparent border leaves out the outline, not the fill.
+            shape.BorderStyle = VBRUN.BorderStyleConstants.vbTransparent
+            shape.FillColor = Color.Blue
+            shape.Refresh()
+            Assert.Equal(ToOleColor6(Color.Blue), frm.Point(20, 20))
         End Using
     End Sub
 
