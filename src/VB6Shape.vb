@@ -176,13 +176,12 @@ Partial Public Class VB6Shape
     End Sub
 
     ''' <summary>
-    ''' Paints onto the container's Graphics. Nothing is drawn in design mode, and a hidden
-    ''' shape or a transparent border skips the fill as well as the outline.
+    ''' Paints onto the container's Graphics. Nothing is drawn in design mode or for a hidden
+    ''' shape, and a transparent border skips only the outline.
     ''' </summary>
     Protected Friend Overrides Sub Refresh(ByVal gr As Graphics)
         If VB6Utils.IsDesignMode = False Then
             If Visible = False Then Return
-            If BorderStyle = VBRUN.BorderStyleConstants.vbTransparent Then Return
             Dim container As IVB6ControlContainer = VB6Utils.GetControlContainer(Me)
             Dim px As Integer = container.ToPixelsX(Left, False)
             Dim py As Integer = container.ToPixelsY(Top, False, False)
@@ -229,6 +228,7 @@ Partial Public Class VB6Shape
             End If
 
             ' The outline is drawn after the fill, so the fill never covers it.
+            If BorderStyle = VBRUN.BorderStyleConstants.vbTransparent Then Return
             Using pn As Pen = VB6Utils.CreatePen(BorderColor, BorderWidth, VB6Utils.VB6BorderStyleToNetDrawStyle(BorderStyle), VBRUN.DrawModeConstants.vbBlackness, Nothing, VBRUN.FillStyleConstants.vbFSTransparent, Drawing2D.LineCap.Flat)
                 Select Case Shape
                     Case VBRUN.ShapeConstants.vbShapeRectangle, VBRUN.ShapeConstants.vbShapeSquare
