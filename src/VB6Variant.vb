@@ -206,7 +206,7 @@ Public Structure VB6Variant
   Public Function ToNumber() As Double
     Select Case Me.Type
       Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, _
-           VariantType.Boolean, VariantType.[Decimal], VariantType.Byte, VariantType.Long
+           VariantType.Currency, VariantType.Boolean, VariantType.[Decimal], VariantType.Byte, VariantType.Long
         Return CDbl(Me.Value)
 
       Case VariantType.Date
@@ -232,7 +232,7 @@ Public Structure VB6Variant
   Public Function ToDate() As DateTime
     Select Case Me.Type
       Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, _
-           VariantType.Boolean, VariantType.[Decimal], VariantType.Byte, VariantType.Long
+           VariantType.Currency, VariantType.Boolean, VariantType.[Decimal], VariantType.Byte, VariantType.Long
         Return New DateTime(1900, 1, 1).AddDays(CDbl(Me.Value))
 
       Case VariantType.Date
