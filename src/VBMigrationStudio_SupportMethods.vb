@@ -210,7 +210,7 @@ Public Module VBMigrationStudio_SupportMethods
     End Sub
 
     <Obsolete("The Font.Weight property isn't supported. This method affects sets Bold property to False if value is 400 or lower, or sets the Bold property to True if value is 700 or higher.")> _
-    Public Sub SetFontWeight6(ByVal font As Font, ByVal value As Short)
+    Public Sub SetFontWeight6(ByRef font As Font, ByVal value As Short)
         If font.Bold AndAlso value <= 400 Then
             FontChangeBold6(font, False)
         ElseIf Not font.Bold AndAlso value >= 700 Then
