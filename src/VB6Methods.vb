@@ -277,15 +277,16 @@ Public Module VB6Methods
     ''' variable of a different user-defined type.
     ''' </summary>
     ''' <remarks>
-    ''' <note type="warning">This method throws an exception if the structures contains strings.
+    ''' <note type="warning">The copy follows the memory layout, so structures that are laid out
+    ''' differently can crash the application.
     ''' </note>
     ''' </remarks>
     <Obsolete("The LSet keyword isn't supported for structures. This replacement method attempts to perform the copy but might crash the application.")> _
     Public Sub LSet6(Of TDest As Structure, TSource As Structure)(ByRef dest As TDest, ByVal source As TSource)
         ' The source is copied through unmanaged memory and read back as TDest. Fields are matched
         ' by byte layout, not by name.
-        Dim intptr As IntPtr = Marshal.AllocHGlobal(Len(source))
-        Marshal.StructureToPtr(source, intptr, True)
+        Dim intptr As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(source))
+        Marshal.StructureToPtr(source, intptr, False)
         dest = CType(Marshal.PtrToStructure(intptr, GetType(TDest)), TDest)
         Marshal.FreeHGlobal(intptr)
     End Sub
