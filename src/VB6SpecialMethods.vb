@@ -339,7 +339,7 @@ Public Module VB6SpecialMethods
 					res = Convert.ChangeType(res, ar.GetType.GetElementType)
 				End If
 				' inspect element if it's an object
-				If VB6VariantMethods.IsObject6(ar.GetValue(indices)) Then
+				If ar.GetValue(indices) IsNot Nothing AndAlso VB6VariantMethods.IsObject6(ar.GetValue(indices)) Then
 					' it could have a default member
 					SetDefaultMember6(ar.GetValue(indices), res)
 				Else

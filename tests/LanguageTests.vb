@@ -61,6 +61,15 @@ Public Class LanguageTests
         Assert.Equal(9, ErrorNumber(Sub() arr(10) = 1))
         Erase6(arr)
         Assert.Equal(0, arr(5))
+        ' An array made with no bounds takes them from ReDim Preserve, and erases or disposes
+        ' with nothing in it.
+        Dim unset As New VB6Array(Of Integer)()
+        Erase6(unset)
+        RedimPreserve6(unset, 1, 3)
+        unset(3) = 3
+        Assert.Equal(3, UBound6(unset))
+        Dim fonts As New VB6Array(Of Font)()
+        fonts.Dispose()
     End Sub
 
     <Fact>
@@ -83,6 +92,8 @@ Public Class LanguageTests
         FontChangeBold6(f, False)
         Assert.False(f.Bold)
         Assert.True(f.Underline)
+        SetFontWeight6(f, 700)
+        Assert.True(f.Bold)
     End Sub
 
     <Fact>
@@ -119,7 +130,22 @@ Public Class LanguageTests
         s = "abcde"
         RSet6(s, "ab")
         Assert.Equal("   ab", s)
+        ' A structure is copied onto another of the same layout.
+        Dim customer As New Customer()
+        LSet6(customer, New Person With {.Name = "Ann", .Age = 30})
+        Assert.Equal("Ann", customer.Name)
+        Assert.Equal(30, customer.Id)
     End Sub
+
+    Private Structure Person
+        Public Name As String
+        Public Age As Integer
+    End Structure
+
+    Private Structure Customer
+        Public Name As String
+        Public Id As Integer
+    End Structure
 
     <Fact>
     Public Sub VariantsConvertAndCompareAsVB6()
@@ -137,6 +163,10 @@ Public Class LanguageTests
         Assert.Equal(True, Equal6(VB6Empty, ""))
         Assert.Equal(False, Equal6("x", VB6Empty))
         Assert.Equal("A", ChrB6(65))
+        ' A Decimal is a Currency variant: a number of days for a date.
+        Dim later As VB6Variant = New VB6Variant(#1/1/2000#) + New VB6Variant(1.5D)
+        Assert.Equal(#1/2/2000 12:00:00 PM#, later.ToDate())
+        Assert.Equal(#1/3/1900 12:00:00 PM#, New VB6Variant(2.5D).ToDate())
     End Sub
 
     <Fact>
