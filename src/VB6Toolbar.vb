@@ -453,8 +453,8 @@ Partial Public Class VB6Toolbar
         ' the matching VB6ButtonMenu.
         Dim button As ToolStripItem = dropDownMenu.OwnerItem
         Dim vb6Button As VB6Button = Buttons.FindVB6Item(button)
-        Dim vb6ButtonMenu As VB6ButtonMenu = vb6Button.ButtonMenus.FindVB6Item(dropDownMenu)
         If vb6Button IsNot Nothing Then
+            Dim vb6ButtonMenu As VB6ButtonMenu = vb6Button.ButtonMenus.FindVB6Item(dropDownMenu)
             VB6ButtonMenuEventDispatcher.Raise(Me, "ButtonMenuClick", vb6ButtonMenu)
         End If
     End Sub
