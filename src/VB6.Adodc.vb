@@ -349,7 +349,7 @@ Public Class VB6Adodc
 
     Protected Overrides Sub CloseTheRecordset()
         ' Close and release the underlying Recordset and Connection objects, if possible
-        If Recordset Is Nothing Then Exit Sub
+        If m_Recordset Is Nothing Then Exit Sub
 
         ' The connection is read before the recordset is released, because it can't be reached
         ' through the recordset afterwards.
@@ -612,6 +612,7 @@ Public Class VB6Adodc
                 Recordset.Move(0)
             Finally
                 IgnoreRecordsetEvents = False
+                updatingRecordsetFields = False
             End Try
         End If
         updatingRecordsetFields = False

@@ -255,7 +255,7 @@ Public Class VB6Data
         ' Empty UserName and Password leave the engine defaults in place.
         If Me.UserName.Length > 0 Then dbEngine.DefaultUser = Me.UserName
         If Me.Password.Length > 0 Then dbEngine.DefaultPassword = Me.Password
-        m_Database = dbEngine.OpenDatabase(Me.DatabaseName, System.Reflection.Missing.Value, Me.ReadOnly, System.Reflection.Missing.Value)
+        m_Database = dbEngine.OpenDatabase(Me.DatabaseName, Me.Exclusive, Me.ReadOnly, Me.Connect)
         m_Recordset = m_Database.OpenRecordset(Me.RecordSource, RstType, Me.Options, System.Reflection.Missing.Value)
         'move to the first record
         If Recordset.BOF AndAlso Not Recordset.EOF Then Recordset.MoveFirst()
@@ -274,7 +274,7 @@ ErrHandler:
         ' Errors while closing are ignored so the release and the OnDataSourceClose
         ' notification still happen.
         On Error Resume Next
-        If Recordset IsNot Nothing Then
+        If m_Recordset IsNot Nothing Then
             Recordset.Close()
             ' Releasing the COM wrappers frees the DAO objects now instead of at garbage
             ' collection. The recordset is closed before its database.

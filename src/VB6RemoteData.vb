@@ -500,9 +500,9 @@ Public Class VB6RemoteData
         VB6EventDispatcher.Raise(Me, "QueryCompleted")
         'manage not implemented properties
         On Error Resume Next
-        m_Resultset.BatchSize = BatchSize
-        m_Resultset.UpdateCriteria = UpdateCriteria
-        m_Resultset.UpdateOperation = UpdateOperation
+        m_Resultset.BatchSize = m_BatchSize
+        m_Resultset.UpdateCriteria = m_UpdateCriteria
+        m_Resultset.UpdateOperation = m_UpdateOperation
         On Error GoTo Overflow
         ' A fresh non-empty resultset may start before the first row. It is moved onto row one
         ' so the bound fields show data. An empty resultset, with BOF and EOF both set, stays
@@ -519,7 +519,7 @@ Overflow:
         ' Close errors are ignored so that a failure on one object does not keep the others
         ' open.
         On Error Resume Next
-        If Not Resultset Is Nothing Then
+        If Not m_Resultset Is Nothing Then
             Resultset.Close()
             ' The COM wrapper is released right away instead of waiting for garbage
             ' collection.

@@ -90,6 +90,13 @@ Public Class DataTests
             adodc.Recordset.MoveFirst()
             Assert.Equal(3L, Query(file, "SELECT COUNT(*) FROM people"))
             Assert.Equal(22L, Query(file, "SELECT age FROM people WHERE name = 'Cy'"))
+            ' After the database refuses an edit, the next one is still written.
+            Query(file, "CREATE TRIGGER young BEFORE UPDATE ON people WHEN NEW.age > 150 BEGIN SELECT RAISE(ABORT, 'too old'); END")
+            txtAge.Text = "200"
+            Assert.ThrowsAny(Of Exception)(Sub() adodc.Recordset.MoveNext())
+            txtAge.Text = "31"
+            adodc.Recordset.MoveNext()
+            Assert.Equal(31L, Query(file, "SELECT age FROM people WHERE name = 'Ann'"))
         End Using
     End Sub
 
@@ -118,6 +125,17 @@ Public Class DataTests
             Assert.Equal(CInt(DAO.EditModeEnum.dbEditInProgress), data.EditMode)
             Click(data, "btnMoveNext")
             Assert.Equal("Bob", txtName.Text)
+            ' A source changed twice before it opens opens once, with the last one.
+            Dim errors As Integer = 0
+            AddHandler data.Error, Sub(ByRef dataErr As Short, ByRef response As Short)
+                                       errors += 1
+                                       response = VBRUN.DataErrorConstants.vbDataErrContinue
+                                   End Sub
+            data.RecordSource = "SELECT * FROM nothing_here"
+            data.RecordSource = "SELECT * FROM people WHERE id = 1"
+            data.Refresh()
+            Assert.Equal(0, errors)
+            Assert.Equal("Annie", txtName.Text)
         End Using
     End Sub
 
@@ -127,12 +145,14 @@ Public Class DataTests
         Using frm As VB6Form = NewForm()
             Dim rdc As New VB6RemoteData()
             frm.Controls.Add(rdc)
+            rdc.BatchSize = 20
             rdc.Connect = "Data Source=" & file
             rdc.SQL = "SELECT * FROM people ORDER BY id"
             rdc.LockType = MSRDC.LockTypeConstants.rdConcurRowVer
             Dim txtAge As VB6TextBox = AddBoundTextBox(frm, rdc, "age")
             rdc.Refresh()
             Assert.Equal("30", txtAge.Text)
+            Assert.Equal(20, rdc.BatchSize)
             Click(rdc, "btnMoveLast")
             Assert.Equal("40", txtAge.Text)
             rdc.Resultset.Edit()
