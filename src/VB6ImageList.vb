@@ -318,6 +318,14 @@ Public Class VB6ListImages
         Else
             ParentControl.ImageList.Images.Add(picture)
         End If
+        ' ImageCollection can only append, so the images after an inserted item are moved
+        ' behind it, one by one, to keep the order of ListImages.
+        If index <> Integer.MinValue Then
+            For i As Integer = index To ItemList.Count - 1
+                ParentControl.ImageList.Images.RemoveAt(index - 1)
+                ParentControl.ImageList.Images.Add(ItemList(i).Key, ItemList(i).Picture)
+            Next
+        End If
 
         ' update the dictionaries, if required
         If key IsNot Nothing Then ItemDict.Add(key, item)

@@ -82,6 +82,9 @@ Public Class CommonControlTests
             images.ListImages.Add(, "blue", Square(Color.Blue))
             Assert.Equal(2, images.ListImages.Count)
             Assert.Equal(2S, images.ListImages("blue").Index)
+            ' An image inserted in front takes its place in the ImageList too.
+            images.ListImages.Add(1, "green", Square(Color.Green))
+            Assert.Equal({"green", "red", "blue"}, images.ImageList.Images.Keys.Cast(Of String)().ToArray())
             Dim tree As New VB6TreeView()
             frm.Controls.Add(tree)
             tree.ImageList = images
