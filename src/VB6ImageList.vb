@@ -340,6 +340,19 @@ Public Class VB6ListImages
         Return item
     End Function
 
+    Public Overrides Sub Clear()
+        ' No underlying collection was passed to the base, so the images are cleared here.
+        MyBase.Clear()
+        ParentControl.ImageList.Images.Clear()
+    End Sub
+
+    Public Overrides Sub Remove(ByVal indexOrKey As Object)
+        ' The position is read before the base removal, while the item can still be found.
+        Dim position As Integer = FindItem(indexOrKey, True).Index - 1
+        MyBase.Remove(indexOrKey)
+        ParentControl.ImageList.Images.RemoveAt(position)
+    End Sub
+
     ' This overload is used while reading the control namestream
     Friend Sub Add(ByVal vb6item As VB6ListImage)
         ' This overload never touches ImageList.Images, so callers must pass images that are

@@ -82,9 +82,11 @@ Public Class CommonControlTests
             images.ListImages.Add(, "blue", Square(Color.Blue))
             Assert.Equal(2, images.ListImages.Count)
             Assert.Equal(2S, images.ListImages("blue").Index)
-            ' An image inserted in front takes its place in the ImageList too.
+            ' The ImageList's own images follow an insert in front, a removal and a clear.
             images.ListImages.Add(1, "green", Square(Color.Green))
             Assert.Equal({"green", "red", "blue"}, images.ImageList.Images.Keys.Cast(Of String)().ToArray())
+            images.ListImages.Remove("red")
+            Assert.Equal({"green", "blue"}, images.ImageList.Images.Keys.Cast(Of String)().ToArray())
             Dim tree As New VB6TreeView()
             frm.Controls.Add(tree)
             tree.ImageList = images
@@ -92,6 +94,8 @@ Public Class CommonControlTests
             Assert.Equal("blue", node.Object.ImageKey)
             node.Image = 1
             Assert.Equal(0, node.Object.ImageIndex)
+            images.ListImages.Clear()
+            Assert.Equal(0, images.ImageList.Images.Count)
         End Using
     End Sub
 
