@@ -118,9 +118,7 @@ Public Class ControlTests
             ' Dragging the thumb raises Scroll; its release, Change.
             bar.Value = 10
             changes = 0
-            SendMessage(bar, &H200, IntPtr.Zero, New IntPtr((8 << 16) Or 22))
-            SendMessage(bar, &H201, New IntPtr(1), New IntPtr((8 << 16) Or 22))
-            SendMessage(bar, &H200, New IntPtr(1), New IntPtr((8 << 16) Or 100))
+            DragThumb(bar, New Point(22, 8), New Point(100, 8))
             Assert.True(scrolls > 0)
             Assert.Equal(0, changes)
             SendMessage(bar, &H202, IntPtr.Zero, New IntPtr((8 << 16) Or 100))
