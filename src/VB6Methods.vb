@@ -502,6 +502,7 @@ Public Module VB6Methods
             ' unless the format includes and 4-th format
             If formats.Length = 4 Then Return formats(3)
             If formats.Length = 2 AndAlso numChars > 0 Then Return formats(1)
+            Return ""
         End If
 
         ' Special processing if there are any @ or & placeholders 

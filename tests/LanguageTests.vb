@@ -5,6 +5,7 @@ Public Class LanguageTests
         Assert.Equal(" 42", Str6(42))
         Assert.Equal("-3.5", Str6(-3.5))
         Assert.Equal("00042.50", Format6(42.5, "00000.00"))
+        Assert.Equal("", Format6(DBNull.Value, "@@@"))
         Dim wide As String = StrConv6("AB", VBA.VbStrConv.vbUnicode)
         Assert.Equal("A" & ChrW(0) & "B" & ChrW(0), wide)
         Assert.Equal("AB", StrConv6(wide, VBA.VbStrConv.vbFromUnicode))
