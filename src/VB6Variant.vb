@@ -1594,7 +1594,7 @@ Public Structure VB6Variant
 
   ''' <summary>
   ''' A Null divisor yields Null and an Empty divisor raises error 6. Any other divisor's Value is
-  ''' read with CDbl.
+  ''' read with CDbl, and a zero raises error 6 too.
   ''' </summary>
   Public Shared Operator /(ByVal num As Double, ByVal var As VB6Variant) As VB6Variant
     Select Case var.Type
@@ -1605,7 +1605,7 @@ Public Structure VB6Variant
         Err.Raise(6)
 
       Case Else
-        Return New VB6Variant(num / CDbl(var.Value))
+        Return New VB6Variant(num) / CDbl(var.Value)
 
     End Select
 
@@ -1630,8 +1630,8 @@ Public Structure VB6Variant
   End Operator
 
   ''' <summary>
-  ''' Empty / Empty raises error 6. Empty divided by any other value gives Double 0 without
-  ''' converting the right side. Every other left value reads both Values with CDbl.
+  ''' Empty / Empty raises error 6. Empty is 0 divided by any other value. Every other left
+  ''' value reads both Values with CDbl; a zero divisor raises error 6, as in the Double overload.
   ''' </summary>
   Public Shared Operator /(ByVal var As VB6Variant, ByVal var2 As VB6Variant) As VB6Variant
     If var2.Type = VariantType.Null Then
@@ -1647,10 +1647,10 @@ Public Structure VB6Variant
           Err.Raise(6)
         End If
 
-        Return New VB6Variant(0.0)
+        Return 0.0 / var2
 
       Case Else
-        Return New VB6Variant(CDbl(var.Value) / CDbl(var2.Value))
+        Return var / CDbl(var2.Value)
 
     End Select
   End Operator
@@ -1848,8 +1848,8 @@ Public Structure VB6Variant
   End Operator
 
   Public Shared Operator ^(ByVal var As VB6Variant, ByVal num As Double) As VB6Variant
-    If num = 0.0 Then
-      Err.Raise(6)
+    If num = 0.0 AndAlso var.Type <> VariantType.Null Then
+      Return New VB6Variant(1.0)
     End If
 
     Select Case var.Type
@@ -1871,7 +1871,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Err.Raise(6)
+        Return New VB6Variant(1.0)
 
       Case Else
         Return New VB6Variant(Math.Pow(num, CDbl(var.Value)))
@@ -1908,8 +1908,8 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        If var2.Type = VariantType.Empty Then
-          Err.Raise(6)
+        If var2.Type = VariantType.Empty OrElse CDbl(var2.Value) = 0 Then
+          Return New VB6Variant(1.0)
         End If
 
         Return New VB6Variant(0.0)
@@ -2412,7 +2412,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 < num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) < num)
@@ -2458,7 +2458,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 < num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) < num)
@@ -2504,7 +2504,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 < num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) < num)
@@ -2550,7 +2550,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 < num)
 
       Case VariantType.Boolean
         Return New VB6Variant([Decimal].Compare(New [Decimal](CShort(var.Value)), num) < 0)
@@ -2650,7 +2650,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant("" < num)
 
       Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, VariantType.Currency, _
            VariantType.String, VariantType.[Decimal], VariantType.Byte, VariantType.Long
@@ -2681,7 +2681,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return var2
+        Return 0 < var2
 
       Case VariantType.Boolean
         Return CShort(var.Value) < var2
@@ -2755,7 +2755,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 > num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) > num)
@@ -2801,7 +2801,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 > num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) > num)
@@ -2847,7 +2847,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 > num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) > num)
@@ -2893,7 +2893,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 > num)
 
       Case VariantType.Boolean
         Return New VB6Variant([Decimal].Compare(New [Decimal](CShort(var.Value)), num) > 0)
@@ -2991,7 +2991,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant("" > num)
 
       Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, VariantType.Currency, _
            VariantType.String, VariantType.[Decimal], VariantType.Byte, VariantType.Long
@@ -3018,7 +3018,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return var2
+        Return 0 > var2
 
       Case VariantType.Boolean
         Return CShort(var.Value) > var2
@@ -3092,7 +3092,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 <= num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) <= num)
@@ -3138,7 +3138,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 <= num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) <= num)
@@ -3184,7 +3184,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 <= num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) <= num)
@@ -3230,7 +3230,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 <= num)
 
       Case VariantType.Boolean
         Return New VB6Variant([Decimal].Compare(New [Decimal](CShort(var.Value)), num) <= 0)
@@ -3322,7 +3322,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant("" <= num)
 
       Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, VariantType.Currency, _
            VariantType.String, VariantType.[Decimal], VariantType.Byte, VariantType.Long
@@ -3349,7 +3349,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return var2
+        Return 0 <= var2
 
       Case VariantType.Boolean
         Return CShort(var.Value) <= var2
@@ -3423,7 +3423,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 >= num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) >= num)
@@ -3469,7 +3469,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 >= num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) >= num)
@@ -3515,7 +3515,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 >= num)
 
       Case VariantType.Boolean
         Return New VB6Variant(CShort(var.Value) >= num)
@@ -3561,7 +3561,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant(0 >= num)
 
       Case VariantType.Boolean
         Return New VB6Variant([Decimal].Compare(New [Decimal](CShort(var.Value)), num) >= 0)
@@ -3653,7 +3653,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return New VB6Variant(num)
+        Return New VB6Variant("" >= num)
 
       Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, VariantType.Currency, _
            VariantType.String, VariantType.[Decimal], VariantType.Byte, VariantType.Long
@@ -3680,7 +3680,7 @@ Public Structure VB6Variant
         Return var
 
       Case VariantType.Empty
-        Return var2
+        Return 0 >= var2
 
       Case VariantType.Boolean
         Return CShort(var.Value) >= var2

@@ -168,6 +168,18 @@ Public Class LanguageTests
         Dim later As VB6Variant = New VB6Variant(#1/1/2000#) + New VB6Variant(1.5D)
         Assert.Equal(#1/2/2000 12:00:00 PM#, later.ToDate())
         Assert.Equal(#1/3/1900 12:00:00 PM#, New VB6Variant(2.5D).ToDate())
+        ' Empty is 0 to a comparison, which gives a Boolean that an If can read.
+        Dim blank As New VB6Variant(Nothing)
+        Assert.Equal("True", (blank < 5).ToString())
+        Assert.Equal("False", (blank >= New VB6Variant(1)).ToString())
+        Assert.Equal("True", (blank < "a").ToString())
+        ' A power of zero is 1, and a zero divisor raises error 6 whatever holds it.
+        Assert.Equal(1.0, CDbl(New VB6Variant(7) ^ 0))
+        Assert.Equal(1.0, CDbl(2 ^ blank))
+        Assert.Equal(1.0, CDbl(blank ^ New VB6Variant(0)))
+        Assert.Equal(6, ErrorNumber(Sub() sum = New VB6Variant(1) / New VB6Variant(0)))
+        Assert.Equal(6, ErrorNumber(Sub() sum = 1 / New VB6Variant(0)))
+        Assert.Equal(6, ErrorNumber(Sub() sum = blank / New VB6Variant(0)))
     End Sub
 
     <Fact>
