@@ -2012,7 +2012,7 @@ Public Partial Class VB6Form
                 Location = New Point((parentRect.Width - Size.Width) \ 2, (parentRect.Height - Size.Height) \ 2)
             ElseIf StartPosition = FormStartPosition.CenterParent AndAlso Owner IsNot Nothing Then
                 Dim parentRect As Rectangle = Owner.Bounds
-                Location = New Point((parentRect.Width - Size.Width) \ 2, (parentRect.Height - Size.Height) \ 2)
+                Location = New Point(parentRect.Left + (parentRect.Width - Size.Width) \ 2, parentRect.Top + (parentRect.Height - Size.Height) \ 2)
             End If
 
             ' check that the MainMenuStrip is properly initialized at load time

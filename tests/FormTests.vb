@@ -52,6 +52,35 @@ Public Class FormTests
         Assert.DoesNotContain(loaded, Forms6.Cast(Of Form)())
     End Sub
 
+    Private Class OwnedForm
+        Inherits VB6Form
+        Public LoadedAt, OwnerAt As Rectangle
+
+        Private Sub OwnedForm_Load() Handles Me.Load
+            LoadedAt = Bounds
+            OwnerAt = Owner.Bounds
+        End Sub
+
+        Private Sub OwnedForm_Activate() Handles Me.Activate
+            BeginInvoke(New Action(Sub() Unload6(Me)))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub FormStartsCentredOverItsOwner()
+        RuntimeTests.StartLibrary()
+        Dim owner As New VB6Form()
+        CType(owner, Form).SetBounds(200, 100, 500, 400)
+        CType(owner, Form).Show()
+        Dim frm As New OwnedForm()
+        frm.StartUpPosition = VBRUN.StartUpPositionConstants.vbStartUpOwner
+        CType(frm, Form).Size = New Size(300, 200)
+        frm.Show(0, owner)
+        Assert.Equal(frm.OwnerAt.Left + (frm.OwnerAt.Width - 300) \ 2, frm.LoadedAt.Left)
+        Assert.Equal(frm.OwnerAt.Top + (frm.OwnerAt.Height - 200) \ 2, frm.LoadedAt.Top)
+        Unload6(owner)
+    End Sub
+
     <Fact>
     Public Sub ScaleModesConvertCoordinates()
         Using frm As New VB6Form()
